@@ -1,6 +1,7 @@
 using System;
 using System.Text;
 using System.IO;
+using TALSALIN.Sale.IniFile;
 
 namespace TALSALIN.Sale.CreateReport
 {

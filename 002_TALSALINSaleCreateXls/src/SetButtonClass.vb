@@ -121,11 +121,11 @@ Public Class SetButtonClass
             ' the message, titled with the sheet name.
             strMacro = "Private sub " & argBtnName & "()" & vbCr &
             "    On Error GoTo NOPRTMSG1" & vbCr & _
-            "    ActiveSheet.PageSetup.PrintArea = """ & vbCr & _
+            "    ActiveSheet.PageSetup.PrintArea = """"" & vbCr & _
             "    ActiveSheet.PageSetup.PrintArea = """ & argCell & """" & vbCr & _
             "    ActiveSheet.PrintPreview" & vbCr & _
             "    Range(""A1"").Select" & vbCr & _
-            "    ActiveSheet.PageSetup.PrintArea = """ & vbCr & _
+            "    ActiveSheet.PageSetup.PrintArea = """"" & vbCr & _
             "    Exit Sub" & vbCr & _
             "NOPRTMSG1:" & vbCr & _
             "    Msg = """ & strMsg & """" & vbCr & _

@@ -161,7 +161,7 @@ Public Class ViewMonthClass
         ObjCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, 0)
         ' The end address is CELL_Y_TITLE + intRecCnt, which is the last data row, so the total
         ' row is left out.
-        ObjCell.Value = "=SUM({0}:{1})".Format(objSheet.Cells(CELL_Y_VALUE, CELL_X_QTY).Address(), _
+        ObjCell.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(CELL_Y_VALUE, CELL_X_QTY).Address(), _
                                                objSheet.Cells(CELL_Y_TITLE + intRecCnt, CELL_X_QTY).Address())
         ObjCell = Nothing
 
@@ -169,7 +169,7 @@ Public Class ViewMonthClass
         ObjCell = objSheet.Cells(CELL_Y_TITLE + intRecCnt + 1, CELL_X_AMT)
         ' The amount total uses the same header setting as the amount cells above it.
         ObjCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(3, CInt(ecrData.HeaderList.Items(1).SubItems(8).Text))
-        ObjCell.Value = "=SUM({0}:{1})".Format(objSheet.Cells(CELL_Y_VALUE, CELL_X_AMT).Address, _
+        ObjCell.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(CELL_Y_VALUE, CELL_X_AMT).Address, _
                                                objSheet.Cells(CELL_Y_TITLE + intRecCnt, CELL_X_AMT).Address)
         ObjCell = Nothing
 
@@ -193,7 +193,7 @@ Public Class ViewMonthClass
         '-----------------------------------------------------------------------
         If GraphClass.GetGraphType(20) = -4111 Then
             ' 縦棒グラフ
-            strGraphTitle1 = "{0}:{1}".Format(objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, _
+            strGraphTitle1 = String.Format("{0}:{1}", objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, _
                                                objSheet.Cells(CELL_Y_TITLE + intRecCnt, CELL_X_AMT).Address)
             ' The source runs from the title row to the last data row across columns F to H, so
             ' the total row is not charted.
@@ -201,13 +201,13 @@ Public Class ViewMonthClass
 
         ElseIf GraphClass.GetGraphType(20) = 5 Then
             ' 円グラフ
-            strGraphTitle2 = "{0}:{1}".Format(objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, _
+            strGraphTitle2 = String.Format("{0}:{1}", objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, _
                                               objSheet.Cells(CELL_Y_TITLE + intRecCnt, CELL_X_QTY).Address)
 
             Dim strGraphArea As String
             ' This area is two separate blocks, the date column and the amount column, so the
             ' customer count column is left out of the pie.
-            strGraphArea = "{0}:{1}, {2}:{3}".Format(objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, _
+            strGraphArea = String.Format("{0}:{1}, {2}:{3}", objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, _
                                                      objSheet.Cells(CELL_Y_TITLE + intRecCnt, CELL_X_TITLE).Address, _
                                                      objSheet.Cells(CELL_Y_TITLE, CELL_X_AMT).Address(), _
                                                      objSheet.Cells(CELL_Y_TITLE + intRecCnt, CELL_X_AMT).Address())

@@ -35,6 +35,14 @@ namespace TALSALIN.Sale
 			PrinterError,			// プリンタエラー
 		}
 
+		// C_ComwThreadClassの通知するメッセージ（ErrNumberのメッセージを指す）
+		public enum MessageIdEnum{
+			NO_PROCESS = ErrNumber.CreateProcError,		// C_COMW.EXEなし（パスを前に付ける）
+			USER_CANCEL = ErrNumber.Cancel,				// ユーザによるキャンセル
+			NO_READ_XDATA = ErrNumber.EcrError_Retry,	// Xデータ読込失敗
+			NO_READ_ZDATA = ErrNumber.EcrError_Z,		// Zデータ読込失敗
+		}
+
 		// ガイダンス番号
 		public enum GuidanceNumber{
 			/// <summary>

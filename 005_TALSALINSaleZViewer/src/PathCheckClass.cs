@@ -143,8 +143,8 @@ namespace TALSALIN.Sale.ZViewer
             bool cs = false;
 
 
-            // All three parts are validated even though the day is only compared as text; the
-            // directory path is built from year and month alone.
+            // All three parts are validated; the directory path is built from year and month
+            // alone.
             if (!CheckDate((int)CheckDateType.Year, argStrYear))
             {
                 return cs;
@@ -165,17 +165,16 @@ namespace TALSALIN.Sale.ZViewer
                 return cs;
             }
 
-            // Day-level match goes through the month folder's subdirectory names, not through
-            // files, and needs both a parsed XZ name and a day equal to argStrDay.
-            foreach (string dName in Directory.GetDirectories(
+            // Day-level match goes through the month folder's files, as the month form does, and
+            // needs both a parsed XZ name and a day equal to argStrDay.
+            foreach (string dName in Directory.GetFiles(
                 new XZDataClass().CreateDirName(PathClass.RootDir, argStrDailyPT, 
                 Convert.ToInt32(argStrYear), Convert.ToInt32(argStrMonth))))
             {
                 XZDataClass.XZFILE_ITEM_TABLE xzFI = new XZDataClass().AnalyzeDataName(
                     new DirectoryInfo(dName).Name);
-                // Convert.ToString(xzFI.Day) drops any leading zero, so a two-digit argStrDay such
-                // as "05" never equals "5"; only days 10 to 31 can match here.
-                if (xzFI.StrXZ != null && argStrDay == Convert.ToString(xzFI.Day))
+                // The day is compared as a number, so the two-digit "05" matches day 5.
+                if (xzFI.StrXZ != null && Convert.ToInt32(argStrDay) == xzFI.Day)
                 {
                     // XZファイルが存在するのでループ抜けます
                     cs = true;
