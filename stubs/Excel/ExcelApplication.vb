@@ -18,7 +18,6 @@ Public Class Application
     Public Property Visible As Boolean
     Public Property SheetsInNewWorkbook As Integer = 1
     Public Property ScreenUpdating As Boolean = True
-    Public Property DisplayAlerts As Boolean = True
     Public Property Caption As String = "Microsoft Excel"
     Public Property Version As String = "12.0"
     Public Property Selection As Object
@@ -67,12 +66,6 @@ Public Class Workbooks
     Public Sub New(ByVal argApp As Application)
         App = argApp
     End Sub
-
-    Public ReadOnly Property Count As Integer
-        Get
-            Return Books.Count
-        End Get
-    End Property
 
     Public Function Add() As Workbook
         Dim book As New Workbook(App)
@@ -314,12 +307,7 @@ Public Class Range
         End Set
     End Property
 
-    Public Property NumberFormat As String
-        Get
-            Dim f As String = Nothing
-            Sheet.Formats.TryGetValue(Worksheet.Key(Areas(0)(0), Areas(0)(1)), f)
-            Return f
-        End Get
+    Public WriteOnly Property NumberFormat As String
         Set(ByVal f As String)
             For Each k As Long In Keys()
                 Sheet.Formats(k) = f
