@@ -285,32 +285,33 @@ namespace TALSALIN.Sale.CreateReport
                 // コマンドライン引数を設定
                 wPSInfo.Arguments = argStrParam;
 
-                // プロセスを開始する
-                Process wPS = Process.Start(wPSInfo);
-
-                // プロセスの終了を待つ
-                wPS.WaitForExit();
-
-                // キャンセルエラー
-                if (wPS.ExitCode == (int)C_ComwEndCode.UserCancel)
+                // プロセスを開始する（終了後に解放する）
+                using (Process wPS = Process.Start(wPSInfo))
                 {
-                    // Cancel is thrown here only to be caught below and turned into the cancel
-                    // message, so it never reaches the caller.
-                    throw new Cancel();
-                }
+                    // プロセスの終了を待つ
+                    wPS.WaitForExit();
 
-                // 異常終了
-                if (wPS.ExitCode != (int)C_ComwEndCode.NormalEnd)
-                {
-                    throw new Exception();
-                }
+                    // キャンセルエラー
+                    if (wPS.ExitCode == (int)C_ComwEndCode.UserCancel)
+                    {
+                        // Cancel is thrown here only to be caught below and turned into the cancel
+                        // message, so it never reaches the caller.
+                        throw new Cancel();
+                    }
 
-                // 結果ファイルの存在チェック
-                if (File.Exists(argStrResFile) == false)
-                {
-                    // A zero exit code alone is not trusted; the result CSV must also exist before
-                    // the report is treated as read.
-                    throw new Exception();
+                    // 異常終了
+                    if (wPS.ExitCode != (int)C_ComwEndCode.NormalEnd)
+                    {
+                        throw new Exception();
+                    }
+
+                    // 結果ファイルの存在チェック
+                    if (File.Exists(argStrResFile) == false)
+                    {
+                        // A zero exit code alone is not trusted; the result CSV must also exist
+                        // before the report is treated as read.
+                        throw new Exception();
+                    }
                 }
             }
             catch (Cancel)

@@ -125,6 +125,10 @@ namespace TALSALIN.Sale.CreateReport
             // 新規作成した帳票数をクリア
             int wNewReport = 0;
 
+            // The worker is kept so that a failure below can stop it before it starts C_COMW.EXE
+            // for the remaining IDs.
+            C_ComwThreadClass wC_ComwThread = null;
+
             // The temp folder is wiped and recreated before the worker starts, so stale CSVs from
             // an earlier run cannot be mistaken for new ones.
             try
@@ -136,7 +140,7 @@ namespace TALSALIN.Sale.CreateReport
                 this.StartExcel();
 
                 // C_Comwスレッドクラスの作成
-                new C_ComwThreadClass(argStrXZ, argStrDailyPT, argStrReportId, this.SyncC_ComwThread, wStrTempDir, wQueue);
+                wC_ComwThread = new C_ComwThreadClass(argStrXZ, argStrDailyPT, argStrReportId, this.SyncC_ComwThread, wStrTempDir, wQueue);
 
                 // システム日時を退避
                 DateTime wDt = System.DateTime.Now;
@@ -257,6 +261,12 @@ namespace TALSALIN.Sale.CreateReport
             }
             catch (Exception e)
             {
+                // 残りのC_COMW.EXE呼び出しを止める
+                if (wC_ComwThread != null)
+                {
+                    wC_ComwThread.ThreadObj.Abort();
+                }
+
                 // Rethrowing with only the message drops the stack trace and the exception type,
                 // and callers see a plain Exception.
                 throw new Exception(e.Message);

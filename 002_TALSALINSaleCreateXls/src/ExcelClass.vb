@@ -264,12 +264,13 @@ Public Class ExcelClass
         ' 要素のMAX1桁目にpoint設定
         argSrc = argSrc.ToUpper()
         If argSrc.StartsWith("F") Then
-            ' TrimStart removes every leading F, so "FF7" also gives "-7".
-            argSrc = String.Format("-{0}", argSrc.TrimStart("F"c))
+            ' TrimStart removes every leading F, so "FF7" also gives "-07". The digits are padded to
+            ' two, so the point stays after the minus sign.
+            argSrc = String.Format("-{0}", argSrc.TrimStart("F"c).PadLeft(2, "0"c))
         End If
         ' Puts a point before the last two characters, so "F12345" becomes "-12345" and then
-        ' "-123.45", and "0500" becomes "05.00". Text shorter than two characters makes Insert
-        ' throw.
+        ' "-123.45", "F5" becomes "-.05", and "0500" becomes "05.00". Text shorter than two
+        ' characters makes Insert throw.
         retStr = argSrc.Insert(argSrc.Length - 2, ".")
 
         Return retStr

@@ -156,9 +156,8 @@ Public Class ViewMonthClass
 
         ' 客数
         ObjCell = objSheet.Cells(CELL_Y_TITLE + intRecCnt + 1, CELL_X_QTY)
-        ' The count total uses a fixed setting of 0, while the count cells above it use the header
-        ' setting.
-        ObjCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, 0)
+        ' The count total uses the same header setting as the count cells above it.
+        ObjCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, CInt(ecrData.HeaderList.Items(1).SubItems(7).Text))
         ' The end address is CELL_Y_TITLE + intRecCnt, which is the last data row, so the total
         ' row is left out.
         ObjCell.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(CELL_Y_VALUE, CELL_X_QTY).Address(), _

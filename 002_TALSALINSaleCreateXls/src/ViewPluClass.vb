@@ -101,7 +101,7 @@ Public Class ViewPluClass
       Next L
 
 		objCell = objSheet.Cells(CELL_Y_TITLE + L2 + CELL_X_TOTALLINE, CELL_X_TITLE + 2)
-      objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, 0)
+      objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, CInt(C.HeaderList.Items(1).SubItems(7).Text))
       ' The sum ends at CELL_Y_TITLE + L2, which is the last data row.
       objCell.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(CELL_Y_VALUE, CELL_X_TITLE + 2).Address, objSheet.Cells(CELL_Y_TITLE + L2, CELL_X_TITLE + 2).Address)
       objCell = Nothing

@@ -111,9 +111,8 @@ Public Class ViewSectionClass
 
         ' 合計セル
         With w_oSheet.Cells(CELL_Y_TITLE + intRowEnd + 1, CELL_X_QTY)
-            ' The quantity total is always shown with no decimals, unlike the row cells. The
-            ' amount total reuses the row precision.
-            .NumberFormat = CellViewFormatClass.MakeNumberFormat(2, 0)
+            ' The quantity and amount totals reuse the row precision.
+            .NumberFormat = CellViewFormatClass.MakeNumberFormat(2, CInt(EcrData.HeaderList.Items(1).SubItems(7).Text))
             ' The sum spans data rows only. With 10 sections this gives SUM of H6:H15.
             .Value = String.Format("=SUM({0}:{1})", _
                                     w_oSheet.Cells(CELL_Y_VALUE, CELL_X_QTY).Address, _

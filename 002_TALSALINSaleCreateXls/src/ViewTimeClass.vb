@@ -131,7 +131,7 @@ Public Class ViewTimeClass
 		With objSheet.Cells(5 + intSecMax + 1, CELL_X_QTY)
 
 			' 書式設定
-			.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, 0) ' 標準
+			.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, CInt(objReadEcrData.HeaderList.Items(1).SubItems(7).Text)) ' 標準
 
 			' 計算式の入力
 			.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(6, CELL_X_QTY).Address, objSheet.Cells(5 + intSecMax, CELL_X_QTY).Address)

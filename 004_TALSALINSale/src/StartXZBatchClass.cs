@@ -33,6 +33,7 @@ namespace TALSALIN.Sale
 			// Blocks the calling thread until the batch exits, so callers on the UI thread freeze
 			// meanwhile; the exit code is not checked.
 			cProc.WaitForExit();										// プロセスの終了待ち
+			cProc.Close();												// プロセスの解放
 		}
 	}
 }
