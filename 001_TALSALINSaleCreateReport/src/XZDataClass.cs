@@ -13,15 +13,15 @@ namespace TALSALIN.Sale.CreateReport
         /// <summary>
         /// 一日の取引データ
         /// </summary>
-        private const string PATh_DAILY    = "DAILY";
+        private const string PATH_DAILY    = "DAILY";
         /// <summary>
         /// PT1回目印字データ
         /// </summary>
-        private const string PATh_PT1       = "PT1";
+        private const string PATH_PT1       = "PT1";
         /// <summary>
         /// PT2回目印字データ
         /// </summary>
-        private const string PATh_PT2       = "PT2";
+        private const string PATH_PT2       = "PT2";
 
         /// <summary>
         /// XZファイル名の最小桁
@@ -62,14 +62,14 @@ namespace TALSALIN.Sale.CreateReport
             // bare XZ folder plus a trailing backslash.
             switch (argStrDailyPT)
             {
-                case PATh_DAILY:
-                    wDailyPt = PATh_DAILY;
+                case PATH_DAILY:
+                    wDailyPt = PATH_DAILY;
                     break;
-                case PATh_PT1:
-                    wDailyPt = PATh_PT1;
+                case PATH_PT1:
+                    wDailyPt = PATH_PT1;
                     break;
-                case PATh_PT2:
-                    wDailyPt = PATh_PT2;
+                case PATH_PT2:
+                    wDailyPt = PATH_PT2;
                     break;
             }
 

@@ -5,7 +5,7 @@ Public Class SetButtonClass
 
     Private Const VBEXT_CT_STDMODULE As Integer = 1 '標準モジュール
     Private Const BTNSIZE_WIDTH As Integer = 50
-    Private Const BTNSIZE_HEIGH As Integer = 27
+    Private Const BTNSIZE_HEIGHT As Integer = 27
 
     Public Class CloseButtonClass
 
@@ -222,7 +222,7 @@ Public Class SetButtonClass
         If Val(XlApp.Application.Version) < 12 Then
 
             '0 = xlButtonControl
-            Dim XlObj As Object = argXlSheet.Shapes.AddFormControl(0, argX, argY, BTNSIZE_WIDTH, BTNSIZE_HEIGH)
+            Dim XlObj As Object = argXlSheet.Shapes.AddFormControl(0, argX, argY, BTNSIZE_WIDTH, BTNSIZE_HEIGHT)
 
             new_button = XlObj
             new_button.Name = argStrBtnName
@@ -237,7 +237,7 @@ Public Class SetButtonClass
             xlSelec = Nothing
 
         Else
-            argXlSheet.Buttons.Add(argX, argY, BTNSIZE_WIDTH, BTNSIZE_HEIGH).Select()
+            argXlSheet.Buttons.Add(argX, argY, BTNSIZE_WIDTH, BTNSIZE_HEIGHT).Select()
             xlSelec = XlApp.selection
             '-------------------------------------------------------------------------------
             '　ボタン名設定

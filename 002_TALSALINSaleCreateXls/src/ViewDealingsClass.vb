@@ -4,7 +4,7 @@ Public Class ViewDealingsClass
     Const CELL_Y_TITLE = 5
     Const CELL_X_TITLE = 6
     Const CELL_Y_VALUE = 6
-    Const CEL_X_REC = 6
+    Const CELL_X_REC = 6
     Const CELL_X_CHAR = 7
     Const CELL_X_QTY = 8
     Const CELL_X_AMT = 9

@@ -9,7 +9,7 @@ Public Class ViewFixTotalClass : Inherits ExcelClass
     ''' Data rows start directly under the title row (row 5).
     ''' </summary>
     Private Const CELL_Y_VALUE As Integer = 6                       '詳細部の出力開始位置（行）
-    Private Const CEL_X_REC As Integer = 6                          'レシート№
+    Private Const CELL_X_REC As Integer = 6                          'レシート№
     Private Const CELL_X_CHAR As Integer = 7                        '文字
     Private Const CELL_X_QTY As Integer = 8                         '数量（客数）
     Private Const CELL_X_AMT As Integer = 9                         '金額（売上）
@@ -94,7 +94,7 @@ Public Class ViewFixTotalClass : Inherits ExcelClass
         Next intColumn
 
         'レシート№列の範囲を取得
-        xlRange = xlSheet.Range(xlSheet.Cells(CELL_Y_VALUE, CEL_X_REC), xlSheet.Cells(CELL_Y_VALUE + intItemCount - 1, CEL_X_REC))
+        xlRange = xlSheet.Range(xlSheet.Cells(CELL_Y_VALUE, CELL_X_REC), xlSheet.Cells(CELL_Y_VALUE + intItemCount - 1, CELL_X_REC))
 
         '番号の表示設定
         xlRange.NumberFormat = CellViewFormatClass.MakeNumberFormat(0, 0)

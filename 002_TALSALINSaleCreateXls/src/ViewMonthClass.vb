@@ -19,13 +19,13 @@ Public Class ViewMonthClass
     Private Const CELL_X_TITLE As Integer = 6     ' 項目列
 
     Private Const CELL_Y_VALUE As Integer = 6     ' 値行
-    Private Const CEL_X_REC As Integer = 6        ' 値列(日付)
+    Private Const CELL_X_REC As Integer = 6        ' 値列(日付)
     Private Const CELL_X_QTY As Integer = 7       ' 値列(売上客数)
     Private Const CELL_X_AMT As Integer = 8       ' 値列(売上額)
 
-    Private Const CELL_X_TOTALLINE As Integer = 1 ' 合計ラインの列
+    Private Const CELL_Y_TOTALLINE As Integer = 1 ' 合計ラインの行
     ''' <summary>
-    ''' CEL_X_REC, CELL_X_TITLE and CELL_X_TOTAL are all column 6. The dates, the first title and
+    ''' CELL_X_REC, CELL_X_TITLE and CELL_X_TOTAL are all column 6. The dates, the first title and
     ''' the total label share one column.
     ''' </summary>
     Private Const CELL_X_TOTAL As Integer = 6     ' 売上計セル
@@ -144,7 +144,7 @@ Public Class ViewMonthClass
         For ii As Integer = 0 To intRecCnt - 1
             ' The dates go in the title column, which is why the alignment above uses
             ' CELL_X_TITLE.
-            objSheet.Cells(CELL_Y_VALUE + ii, CEL_X_REC) = ecrData.DataSecList.Items(ii).SubItems(0).Text    ' 月日時分
+            objSheet.Cells(CELL_Y_VALUE + ii, CELL_X_REC) = ecrData.DataSecList.Items(ii).SubItems(0).Text    ' 月日時分
             objSheet.Cells(CELL_Y_VALUE + ii, CELL_X_QTY) = CreateQty(ecrData.DataSecList.Items(ii).SubItems(1).Text) ' 売上客数
             objSheet.Cells(CELL_Y_VALUE + ii, CELL_X_AMT) = CreateAmt(ecrData.DataSecList.Items(ii).SubItems(2).Text) ' 売上額
         Next

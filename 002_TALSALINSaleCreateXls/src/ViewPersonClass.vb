@@ -3,7 +3,7 @@ Public Class ViewPersonClass
     Const CELL_Y_TITLE As Integer = 5
     Const CELL_X_TITLE As Integer = 6
     Const CELL_Y_VALUE As Integer = 6 'Data
-    Const CEL_X_REC As Integer = 6
+    Const CELL_X_REC As Integer = 6
     Const CELL_X_CHAR As Integer = 7
     Const CELL_X_QTY As Integer = 8
     Const CELL_X_AMT As Integer = 9
@@ -51,9 +51,9 @@ Public Class ViewPersonClass
             objtitle = Nothing
         Next
 
-        ' Column 6 holds the label (CELL_X_TITLE equals CEL_X_REC), so the labels get this centred
+        ' Column 6 holds the label (CELL_X_TITLE equals CELL_X_REC), so the labels get this centred
         ' number format.
-        objcells = objSheet.Range(objSheet.Cells(CELL_Y_VALUE, CEL_X_REC), objSheet.Cells(CELL_Y_VALUE + nRptCount - 1, CEL_X_REC))
+        objcells = objSheet.Range(objSheet.Cells(CELL_Y_VALUE, CELL_X_REC), objSheet.Cells(CELL_Y_VALUE + nRptCount - 1, CELL_X_REC))
         objcells.NumberFormat = CellViewFormatClass.MakeNumberFormat(0, 0)
         objcells.HorizontalAlignment = ExcelClass.Xl.xlCenter
         objcells = Nothing

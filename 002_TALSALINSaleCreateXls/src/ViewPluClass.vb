@@ -12,16 +12,16 @@ Public Class ViewPluClass
 
    Const CELL_Y_VALUE = 7 - 1
 
-   Const CEL_X_REC = 6
+   Const CELL_X_REC = 6
 
 	Const CELL_X_CHAR = 7
 	Const CELL_X_QTY = 8
 	Const CELL_X_AMT = 9
 
 	''' <summary>
-	''' This is a row offset, not a column: the total row is 1 below the last data row.
+	''' The total row is 1 below the last data row.
 	''' </summary>
-	Const CELL_X_TOTALLINE = 1
+	Const CELL_Y_TOTALLINE = 1
 	Const CELL_X_TOTAL = 7
 
 	Public Shared Sub ViewReport(ByVal argStrSheetName As String, ByVal argStrXZData As String, ByVal argStrPgmData As String, ByVal argStrXZ As String, ByVal argStrDailyPT As String)
@@ -53,8 +53,8 @@ Public Class ViewPluClass
       DrawLine(objSheet, objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE + L2, CELL_X_AMT))
       objSheet.Range(objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE, CELL_X_AMT)).Borders(Xl.xlBottom).LineStyle = Xl.xlDouble
 
-      DrawLine(objSheet, objSheet.Cells(CELL_Y_TITLE + L2 + CELL_X_TOTALLINE, CELL_X_TOTAL), objSheet.Cells(CELL_Y_TITLE + L2 + CELL_X_TOTALLINE, CELL_X_AMT))
-      objSheet.Range(objSheet.Cells(CELL_Y_TITLE + L2 + CELL_X_TOTALLINE, CELL_X_TOTAL), objSheet.Cells(CELL_Y_TITLE + L2 + CELL_X_TOTALLINE, CELL_X_AMT)).Borders(Xl.xlTop).LineStyle = Xl.xlDouble
+      DrawLine(objSheet, objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_TOTAL), objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_AMT))
+      objSheet.Range(objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_TOTAL), objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_AMT)).Borders(Xl.xlTop).LineStyle = Xl.xlDouble
 
       ItemList = (New ListItemClass).GetListItem(14)
       ' sätter rubriker
@@ -66,7 +66,7 @@ Public Class ViewPluClass
       Next L
 
       ' sätter totaltext
-      objCell = objSheet.Cells(CELL_Y_TITLE + L2 + CELL_X_TOTALLINE, CELL_X_TOTAL)
+      objCell = objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_TOTAL)
       objCell.HorizontalAlignment = Xl.xlCenter
       objCell.Value = CUtilIniClass.LISTITEM_XZ.KeyTbl.StrTotal
       objCell = Nothing
@@ -100,18 +100,18 @@ Public Class ViewPluClass
 			objSheet.Cells(CELL_Y_VALUE + L, CELL_X_TITLE + 3) = CreateAmt(C.DataSecList.Items(L).SubItems(6).Text)
       Next L
 
-		objCell = objSheet.Cells(CELL_Y_TITLE + L2 + CELL_X_TOTALLINE, CELL_X_TITLE + 2)
+		objCell = objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_TITLE + 2)
       objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, CInt(C.HeaderList.Items(1).SubItems(7).Text))
       ' The sum ends at CELL_Y_TITLE + L2, which is the last data row.
       objCell.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(CELL_Y_VALUE, CELL_X_TITLE + 2).Address, objSheet.Cells(CELL_Y_TITLE + L2, CELL_X_TITLE + 2).Address)
       objCell = Nothing
 
-		objCell = objSheet.Cells(CELL_Y_TITLE + L2 + CELL_X_TOTALLINE, CELL_X_TITLE + 3)
+		objCell = objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_TITLE + 3)
       objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(3, CInt(C.HeaderList.Items(1).SubItems(8).Text))
       objCell.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(CELL_Y_VALUE, CELL_X_TITLE + 3).Address, objSheet.Cells(CELL_Y_TITLE + L2, CELL_X_TITLE + 3).Address)
       objCell = Nothing
 
-      SetFont(objSheet, objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE + L2 + CELL_X_TOTALLINE, CELL_X_TITLE + 3), False)
+      SetFont(objSheet, objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_TITLE + 3), False)
 
 		' L2 + 6 is the total row, so the print area runs from row 1 through the totals.
 		SetButtonClass.PrintButtonClass.CreateButton(objSheet, 401, 69, String.Format("C{0}:M{1}", 1, L2 + 6))

@@ -7,12 +7,12 @@ Public Class ViewSectionClass
     Const CELL_X_TITLE = 6
 
     Const CELL_Y_VALUE = 6
-    Const CEL_X_REC = 6
+    Const CELL_X_REC = 6
     Const CELL_X_CHAR = 7
     Const CELL_X_QTY = 8
     Const CELL_X_AMT = 9
 
-    Const CELL_X_TOTALLINE = 1
+    Const CELL_Y_TOTALLINE = 1
     Const CELL_X_TOTAL = 7
 
 
@@ -77,7 +77,7 @@ Public Class ViewSectionClass
         End With
 
         ' CD名称セル
-        With w_oSheet.Range(w_oSheet.Cells(CELL_Y_VALUE, CEL_X_REC), w_oSheet.Cells(CELL_Y_VALUE + intRowEnd - 1, CEL_X_REC))
+        With w_oSheet.Range(w_oSheet.Cells(CELL_Y_VALUE, CELL_X_REC), w_oSheet.Cells(CELL_Y_VALUE + intRowEnd - 1, CELL_X_REC))
             .NumberFormat = CellViewFormatClass.MakeNumberFormat(0, 0)
             .HorizontalAlignment = ExcelClass.Xl.xlCenter
         End With
@@ -96,12 +96,12 @@ Public Class ViewSectionClass
                 ' and amount are fields 1 and 2. The program file therefore needs at least as many
                 ' rows as the ECR data.
                 If argStrPgmData Is Nothing Then
-                    .Cells(CELL_Y_VALUE + i, CEL_X_REC) = EcrData.DataSecList.Items(i).SubItems(0).Text
+                    .Cells(CELL_Y_VALUE + i, CELL_X_REC) = EcrData.DataSecList.Items(i).SubItems(0).Text
                     .Cells(CELL_Y_VALUE + i, CELL_X_CHAR) = EcrData.DataSecList.Items(i).SubItems(1).Text
                     .Cells(CELL_Y_VALUE + i, CELL_X_QTY) = ExcelClass.CreateQty(EcrData.DataSecList.Items(i).SubItems(4).Text)
                     .Cells(CELL_Y_VALUE + i, CELL_X_AMT) = ExcelClass.CreateAmt(EcrData.DataSecList.Items(i).SubItems(5).Text)
                 Else
-                    .Cells(CELL_Y_VALUE + i, CEL_X_REC) = EcrData.DataSecList.Items(i).SubItems(0).Text
+                    .Cells(CELL_Y_VALUE + i, CELL_X_REC) = EcrData.DataSecList.Items(i).SubItems(0).Text
                     .Cells(CELL_Y_VALUE + i, CELL_X_CHAR) = PgmData.DataSecList.Items(i).SubItems(1).Text
                     .Cells(CELL_Y_VALUE + i, CELL_X_QTY) = ExcelClass.CreateQty(EcrData.DataSecList.Items(i).SubItems(1).Text)
                     .Cells(CELL_Y_VALUE + i, CELL_X_AMT) = ExcelClass.CreateAmt(EcrData.DataSecList.Items(i).SubItems(2).Text)

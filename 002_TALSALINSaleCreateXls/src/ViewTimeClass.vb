@@ -9,10 +9,10 @@ Public Class ViewTimeClass
 	Const CELL_X_TITLE As Integer = 6 ' タイトル列
 	Const CELL_Y_VALUE As Integer = 6 ' データ開始行の行位置
 
-	Const CEL_X_REC As Integer = 6		' 時間帯列
+	Const CELL_X_REC As Integer = 6		' 時間帯列
 	Const CELL_X_QTY As Integer = 7		' 数量列
 	Const CELL_X_AMT As Integer = 8		' 金額列
-	Const CELL_X_TOTALLINE As Integer = 1 ' トータル行の行位置
+	Const CELL_Y_TOTALLINE As Integer = 1 ' トータル行の行位置
 	Const CELL_X_TOTAL As Integer = 6 ' トータル列
 
 	' 実行関数
@@ -118,7 +118,7 @@ Public Class ViewTimeClass
 		With objSheet
 			For i = 0 To intSecMax - 1
 				' CInt throws if the slot id text is not numeric.
-				.Cells(CELL_Y_VALUE + i, CEL_X_REC) = MakeTimeZone(0, CInt(objReadEcrData.DataSecList.Items(i).SubItems(0).Text))		' 時間帯
+				.Cells(CELL_Y_VALUE + i, CELL_X_REC) = MakeTimeZone(0, CInt(objReadEcrData.DataSecList.Items(i).SubItems(0).Text))		' 時間帯
 				.Cells(CELL_Y_VALUE + i, CELL_X_QTY) = ExcelClass.CreateQty(objReadEcrData.DataSecList.Items(i).SubItems(1).Text)		' 数量
 				.Cells(CELL_Y_VALUE + i, CELL_X_AMT) = ExcelClass.CreateAmt(objReadEcrData.DataSecList.Items(i).SubItems(2).Text)		' 売上金額
 

@@ -52,7 +52,7 @@ namespace TALSALIN.Sale.IniFile
 			// IV 項目設定
 			new LISTITEM_XZ().Read_LISTITEM_XZ();
 			// V ボタン設定
-			new XLSBUTTON_XZ().Read_ELXBUTTON_XZ();
+			new XLSBUTTON_XZ().Read_XLSBUTTON_XZ();
 		}
 
         /// <summary>
@@ -225,7 +225,7 @@ namespace TALSALIN.Sale.IniFile
 			}
 			public static KEYTABLE KeyTbl;
 
-			public void Read_ELXBUTTON_XZ()
+			public void Read_XLSBUTTON_XZ()
 			{
                 System.Text.StringBuilder buffer = new System.Text.StringBuilder(READSIZE);
 
