@@ -111,7 +111,7 @@ Public Class SetButtonClass
 
             ' This message is embedded inside a VBA string literal, so it must not contain a
             ' double quote.
-            strMsg = New MessageClass().GetMessage(0, 15)
+            strMsg = New MessageClass().GetMessage(0, MessageClass.ErrNumber.PrinterError)
 
             xVBComponent = XlBook.VBProject.VBComponents
             objVBComp = xVBComponent.Add(VBEXT_CT_STDMODULE)
@@ -146,7 +146,7 @@ Public Class SetButtonClass
             Dim strMacro As String
             Dim strMsg As String
 
-            strMsg = New MessageClass().GetMessage(0, 15)
+            strMsg = New MessageClass().GetMessage(0, MessageClass.ErrNumber.PrinterError)
 
             Dim s_Graph_Sheet As String
             s_Graph_Sheet = GraphClass.CreateGraphSheetName(argStrName)

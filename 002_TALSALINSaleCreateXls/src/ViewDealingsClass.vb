@@ -51,11 +51,11 @@ Public Class ViewDealingsClass
         '----------------------------------------------------------------------------
         DrawLine(xlSheet, _
                  xlSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), _
-                 xlSheet.Cells(5 + intRecCount, 9))
+                 xlSheet.Cells(CELL_Y_TITLE + intRecCount, CELL_X_AMT))
 
         'Ÿ  
         With xlSheet.Range(xlSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE) _
-                           , xlSheet.Cells(CELL_Y_TITLE, 9))
+                           , xlSheet.Cells(CELL_Y_TITLE, CELL_X_AMT))
             .Borders(Xl.xlBottom).LineStyle = Xl.xlDouble
         End With
 
@@ -71,7 +71,7 @@ Public Class ViewDealingsClass
 
         'Item 
         With xlSheet.Range(xlSheet.Cells(CELL_Y_VALUE, CELL_X_TITLE), _
-                           xlSheet.Cells(CELL_Y_VALUE + intRecCount - 1, CELL_Y_VALUE))
+                           xlSheet.Cells(CELL_Y_VALUE + intRecCount - 1, CELL_X_REC))
             .NumberFormat = CellViewFormatClass.MakeNumberFormat(0, 0)
             .HorizontalAlignment = Xl.xlCenter
         End With
@@ -127,7 +127,7 @@ Public Class ViewDealingsClass
         '   Ÿ  .
         '-----------------------------------------------------------------------------
         SetFont(xlSheet, xlSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), _
-                xlSheet.Cells(5 + intRecCount, 9), False)
+                xlSheet.Cells(CELL_Y_TITLE + intRecCount, CELL_X_AMT), False)
 
         '------------------------------------------------------------------------------
         ' ư ġ

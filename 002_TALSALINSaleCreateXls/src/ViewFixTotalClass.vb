@@ -77,10 +77,10 @@ Public Class ViewFixTotalClass : Inherits ExcelClass
         strHideData = IniFileClass.GetPrivateProfileStringByByteArray("FIXTTL_DISP", Nothing, CUtilIniClass.FilePath)
 
         '罫線の描画
-        DrawLine(xlSheet, xlSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), xlSheet.Cells(CELL_Y_TITLE + intItemCount, 9))
+        DrawLine(xlSheet, xlSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), xlSheet.Cells(CELL_Y_TITLE + intItemCount, CELL_X_AMT))
 
         'タイトル行の下部罫線を設定
-        xlRange = xlSheet.Range(xlSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), xlSheet.Cells(CELL_Y_TITLE, 9))
+        xlRange = xlSheet.Range(xlSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), xlSheet.Cells(CELL_Y_TITLE, CELL_X_AMT))
         xlRange.Borders(Xl.xlBottom).LineStyle = Xl.xlDouble
 
         'アイテムリストの読み込み
@@ -122,29 +122,29 @@ Public Class ViewFixTotalClass : Inherits ExcelClass
             ' quantity and amount fields shift down by one.
             If argStrPgmData Is Nothing Then
                 'レシート№の設定
-                xlCell.Cells(CELL_Y_VALUE + intRow, 6) = objData.DataSecList.Items(intRow).SubItems(0).Text
+                xlCell.Cells(CELL_Y_VALUE + intRow, CELL_X_REC) = objData.DataSecList.Items(intRow).SubItems(0).Text
                 '業務名称のセット
-                xlCell.Cells(CELL_Y_VALUE + intRow, 7) = objData.DataSecList.Items(intRow).SubItems(1).Text.Trim(" "c)
+                xlCell.Cells(CELL_Y_VALUE + intRow, CELL_X_CHAR) = objData.DataSecList.Items(intRow).SubItems(1).Text.Trim(" "c)
                 '客数のセット
-                xlCell.Cells(CELL_Y_VALUE + intRow, 8) = CreateQty(objData.DataSecList.Items(intRow).SubItems(2).Text)
+                xlCell.Cells(CELL_Y_VALUE + intRow, CELL_X_QTY) = CreateQty(objData.DataSecList.Items(intRow).SubItems(2).Text)
                 '売上のセット
-                xlCell.Cells(CELL_Y_VALUE + intRow, 9) = CreateAmt(objData.DataSecList.Items(intRow).SubItems(3).Text)
+                xlCell.Cells(CELL_Y_VALUE + intRow, CELL_X_AMT) = CreateAmt(objData.DataSecList.Items(intRow).SubItems(3).Text)
             Else
                 'レシート№の設定
-                xlCell.Cells(CELL_Y_VALUE + intRow, 6) = objData.DataSecList.Items(intRow).SubItems(0).Text
+                xlCell.Cells(CELL_Y_VALUE + intRow, CELL_X_REC) = objData.DataSecList.Items(intRow).SubItems(0).Text
                 '業務名称のセット
-                xlCell.Cells(CELL_Y_VALUE + intRow, 7) = objPgmData.DataSecList.Items(intRow).SubItems(1).Text.Trim(" "c)
+                xlCell.Cells(CELL_Y_VALUE + intRow, CELL_X_CHAR) = objPgmData.DataSecList.Items(intRow).SubItems(1).Text.Trim(" "c)
                 '客数のセット
-                xlCell.Cells(CELL_Y_VALUE + intRow, 8) = CreateQty(objData.DataSecList.Items(intRow).SubItems(1).Text)
+                xlCell.Cells(CELL_Y_VALUE + intRow, CELL_X_QTY) = CreateQty(objData.DataSecList.Items(intRow).SubItems(1).Text)
                 '売上のセット
-                xlCell.Cells(CELL_Y_VALUE + intRow, 9) = CreateAmt(objData.DataSecList.Items(intRow).SubItems(2).Text)
+                xlCell.Cells(CELL_Y_VALUE + intRow, CELL_X_AMT) = CreateAmt(objData.DataSecList.Items(intRow).SubItems(2).Text)
             End If
 
             '業務名称が空の場合、該当行を非表示とする
-            If xlSheet.Cells(CELL_Y_VALUE + intRow, 7).Value = Nothing Then
+            If xlSheet.Cells(CELL_Y_VALUE + intRow, CELL_X_CHAR).Value = Nothing Then
                 ' RowHeight 0 hides the whole row. The column used to reach the row does not
                 ' matter.
-                xlSheet.Cells(CELL_Y_VALUE + intRow, 7).RowHeight = 0
+                xlSheet.Cells(CELL_Y_VALUE + intRow, CELL_X_CHAR).RowHeight = 0
             End If
 
             '非表示データの検索処理
@@ -154,7 +154,7 @@ Public Class ViewFixTotalClass : Inherits ExcelClass
                     ' on either side throws.
                     If Convert.ToInt32(objData.DataSecList.Items(intRow).SubItems(0).Text) = Convert.ToInt32(strHideData(intColumn)) Then
                         'レシート№が一致したら、該当行を非表示とする
-                        xlSheet.Cells(CELL_Y_VALUE + intRow, 7).RowHeight = 0
+                        xlSheet.Cells(CELL_Y_VALUE + intRow, CELL_X_CHAR).RowHeight = 0
                         Exit For
                     End If
                 Next intColumn
@@ -166,7 +166,7 @@ Public Class ViewFixTotalClass : Inherits ExcelClass
         Call AmtTrim(xlSheet, intItemCount)
 
         'フォントの設定
-        SetFont(xlSheet, xlSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), xlSheet.Cells(CELL_Y_TITLE + intItemCount, 9), False)
+        SetFont(xlSheet, xlSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), xlSheet.Cells(CELL_Y_TITLE + intItemCount, CELL_X_AMT), False)
 
         '印刷ボタンの設定
         SetButtonClass.PrintButtonClass.CreateButton(xlSheet, 401, 69, "C" & 1 & ":" & "M" & intItemCount + CELL_Y_VALUE)
@@ -224,7 +224,7 @@ Public Class ViewFixTotalClass : Inherits ExcelClass
                     '行数分ループ
                     For j = 0 To argItemCnt - 1
                         'セクション№が一致したとき、その行の売上を加算
-                        If Convert.ToInt32(argXlSheet.Cells(CELL_Y_VALUE + j, 6).Value) = Convert.ToInt32(strDtArray(SecNoCol)) Then
+                        If Convert.ToInt32(argXlSheet.Cells(CELL_Y_VALUE + j, CELL_X_REC).Value) = Convert.ToInt32(strDtArray(SecNoCol)) Then
                             intAmt += Convert.ToInt32(argXlSheet.Cells(CELL_Y_VALUE + j, CELL_X_AMT).Value())
                             Exit For
                         End If
@@ -233,7 +233,7 @@ Public Class ViewFixTotalClass : Inherits ExcelClass
 
                 For j = 0 To argItemCnt - 1
                     '売上の設定
-                    If CDbl(arrString(i)) = Convert.ToInt32(argXlSheet.Cells(CELL_Y_VALUE + j, 6).Value) Then
+                    If CDbl(arrString(i)) = Convert.ToInt32(argXlSheet.Cells(CELL_Y_VALUE + j, CELL_X_REC).Value) Then
                         argXlSheet.Cells(CELL_Y_VALUE + j, CELL_X_AMT).Value = intAmt
                     End If
                 Next j

@@ -190,7 +190,7 @@ Public Class ViewMonthClass
         '-----------------------------------------------------------------------
         ' グラフ作成
         '-----------------------------------------------------------------------
-        If GraphClass.GetGraphType(20) = -4111 Then
+        If GraphClass.GetGraphType(20) = Xl.xlCombination Then
             ' 縦棒グラフ
             strGraphTitle1 = String.Format("{0}:{1}", objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, _
                                                objSheet.Cells(CELL_Y_TITLE + intRecCnt, CELL_X_AMT).Address)
@@ -198,7 +198,7 @@ Public Class ViewMonthClass
             ' the total row is not charted.
             Call GraphClass.CreateGraphSheet(objSheet, argStrSheetName, strGraphTitle1, strTitles, strGraphTitle) ' 基本情報のグラフ作成
 
-        ElseIf GraphClass.GetGraphType(20) = 5 Then
+        ElseIf GraphClass.GetGraphType(20) = Xl.xlPie Then
             ' 円グラフ
             strGraphTitle2 = String.Format("{0}:{1}", objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, _
                                               objSheet.Cells(CELL_Y_TITLE + intRecCnt, CELL_X_QTY).Address)

@@ -47,7 +47,7 @@ Public Class ViewPersonClass
             Dim objtitle As Object
             objtitle = objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE + i)
             objtitle.Value = strTitles(i)
-            objtitle.HorizontalAlignment = -4108
+            objtitle.HorizontalAlignment = ExcelClass.Xl.xlCenter
             objtitle = Nothing
         Next
 

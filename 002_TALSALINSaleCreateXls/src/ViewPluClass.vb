@@ -92,26 +92,24 @@ Public Class ViewPluClass
 
       ' Fyller data
       For L = 0 To L2 - 1
-         objSheet.Cells(CELL_Y_VALUE + L, CELL_X_TITLE + 0) = C.DataSecList.Items(L).SubItems(0).Text
-         objSheet.Cells(CELL_Y_VALUE + L, CELL_X_TITLE + 1) = C.DataSecList.Items(L).SubItems(1).Text
-			' CELL_X_TITLE + 2 and + 3 are columns 8 and 9, the same as CELL_X_QTY and CELL_X_AMT
-			' formatted above.
-			objSheet.Cells(CELL_Y_VALUE + L, CELL_X_TITLE + 2) = CreateQty(C.DataSecList.Items(L).SubItems(5).Text)
-			objSheet.Cells(CELL_Y_VALUE + L, CELL_X_TITLE + 3) = CreateAmt(C.DataSecList.Items(L).SubItems(6).Text)
+         objSheet.Cells(CELL_Y_VALUE + L, CELL_X_REC) = C.DataSecList.Items(L).SubItems(0).Text
+         objSheet.Cells(CELL_Y_VALUE + L, CELL_X_CHAR) = C.DataSecList.Items(L).SubItems(1).Text
+			objSheet.Cells(CELL_Y_VALUE + L, CELL_X_QTY) = CreateQty(C.DataSecList.Items(L).SubItems(5).Text)
+			objSheet.Cells(CELL_Y_VALUE + L, CELL_X_AMT) = CreateAmt(C.DataSecList.Items(L).SubItems(6).Text)
       Next L
 
-		objCell = objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_TITLE + 2)
+		objCell = objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_QTY)
       objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, CInt(C.HeaderList.Items(1).SubItems(7).Text))
       ' The sum ends at CELL_Y_TITLE + L2, which is the last data row.
-      objCell.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(CELL_Y_VALUE, CELL_X_TITLE + 2).Address, objSheet.Cells(CELL_Y_TITLE + L2, CELL_X_TITLE + 2).Address)
+      objCell.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(CELL_Y_VALUE, CELL_X_QTY).Address, objSheet.Cells(CELL_Y_TITLE + L2, CELL_X_QTY).Address)
       objCell = Nothing
 
-		objCell = objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_TITLE + 3)
+		objCell = objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_AMT)
       objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(3, CInt(C.HeaderList.Items(1).SubItems(8).Text))
-      objCell.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(CELL_Y_VALUE, CELL_X_TITLE + 3).Address, objSheet.Cells(CELL_Y_TITLE + L2, CELL_X_TITLE + 3).Address)
+      objCell.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(CELL_Y_VALUE, CELL_X_AMT).Address, objSheet.Cells(CELL_Y_TITLE + L2, CELL_X_AMT).Address)
       objCell = Nothing
 
-      SetFont(objSheet, objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_TITLE + 3), False)
+      SetFont(objSheet, objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_AMT), False)
 
 		' L2 + 6 is the total row, so the print area runs from row 1 through the totals.
 		SetButtonClass.PrintButtonClass.CreateButton(objSheet, 401, 69, String.Format("C{0}:M{1}", 1, L2 + 6))

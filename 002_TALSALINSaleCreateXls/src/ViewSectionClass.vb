@@ -142,14 +142,14 @@ Public Class ViewSectionClass
 
         Dim strGraphRange As String
         ' Any chart type other than these two values produces no chart.
-        If GraphClass.GetGraphType(15) = -4111 Then
+        If GraphClass.GetGraphType(15) = Xl.xlCombination Then
             ' Headings are included as series names. The code column and total row are excluded.
             strGraphRange = String.Format("{0}:{1}", _
                                           w_oSheet.Cells(CELL_Y_TITLE, CELL_X_CHAR).Address, _
                                           w_oSheet.Cells(CELL_Y_TITLE + intRowEnd, CELL_X_AMT).Address)
             GraphClass.CreateGraphSheet(w_oSheet, argStrSheetName, strGraphRange, w_arrItem, w_strPrintInfo)
 
-        ElseIf GraphClass.GetGraphType(15) = 5 Then
+        ElseIf GraphClass.GetGraphType(15) = Xl.xlPie Then
             ' 円グラフ作成
             Dim w_arrGraphTitle(3) As String
             Dim w_arrGraphItem() As String

@@ -52,10 +52,10 @@ Public Class ViewTimeClass
 		MakeStr = CreateReportInfoClass.CreateReportInfo(objSheet, objReadEcrData.HeaderList, 0, argStrXZData, argStrXZ, argStrDailyPT)
 
 		' ヘッダーフォーマット作成
-		DrawLine(objSheet, objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE + intSecMax + 1, 8)) ' 任意
+		DrawLine(objSheet, objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE + intSecMax + CELL_Y_TOTALLINE, CELL_X_AMT)) ' 任意
 
 		' ヘッダー行を作る
-		With objSheet.Range(objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE, 8))
+		With objSheet.Range(objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE, CELL_X_AMT))
 
 			' ボーダースタイルを適用
 			With .Borders(Xl.xlBottom)
@@ -67,7 +67,7 @@ Public Class ViewTimeClass
 		Dim objRange As Object
 
 		' トータル行を作る
-		objRange = objSheet.Range(objSheet.Cells(5 + intSecMax + 1, 6), objSheet.Cells(5 + intSecMax + 1, 8))
+		objRange = objSheet.Range(objSheet.Cells(CELL_Y_TITLE + intSecMax + CELL_Y_TOTALLINE, CELL_X_TOTAL), objSheet.Cells(CELL_Y_TITLE + intSecMax + CELL_Y_TOTALLINE, CELL_X_AMT))
 
 		' ボーダースタイルを適用
 		With objRange.Borders(Xl.xlTop)
@@ -81,12 +81,12 @@ Public Class ViewTimeClass
 
 		' タイトル行を作る
 		For i = 0 To strHeader.Length - 1
-			objSheet.Cells(CELL_Y_TITLE, 6 + i).Value = strHeader(i)
-			objSheet.Cells(CELL_Y_TITLE, 6 + i).HorizontalAlignment = Xl.xlCenter
+			objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE + i).Value = strHeader(i)
+			objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE + i).HorizontalAlignment = Xl.xlCenter
 		Next
 
 		' The total label shares the total row with the two SUM formulas.
-		With objSheet.Cells(5 + intSecMax + 1, 6)
+		With objSheet.Cells(CELL_Y_TITLE + intSecMax + CELL_Y_TOTALLINE, CELL_X_TOTAL)
 			.HorizontalAlignment = Xl.xlCenter
 			.Value = IniFile.CUtilIniClass.LISTITEM_XZ.KeyTbl.StrTotal
 		End With
@@ -95,7 +95,7 @@ Public Class ViewTimeClass
 
 		' フォーマットを設定する
 		' 時間帯列
-		objCell = objSheet.Range(objSheet.Cells(CELL_Y_VALUE, CELL_X_TITLE), objSheet.Cells(6 + intSecMax - 1, CELL_X_TITLE))
+		objCell = objSheet.Range(objSheet.Cells(CELL_Y_VALUE, CELL_X_TITLE), objSheet.Cells(CELL_Y_VALUE + intSecMax - 1, CELL_X_TITLE))
 
 		' 書式設定
 		objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(1, 0) ' 標準
@@ -103,13 +103,13 @@ Public Class ViewTimeClass
 		objCell.HorizontalAlignment = Xl.xlCenter
 
 		' 数量列
-		objCell = objSheet.Range(objSheet.Cells(CELL_Y_VALUE, CELL_X_QTY), objSheet.Cells(6 + intSecMax - 1, CELL_X_QTY))
+		objCell = objSheet.Range(objSheet.Cells(CELL_Y_VALUE, CELL_X_QTY), objSheet.Cells(CELL_Y_VALUE + intSecMax - 1, CELL_X_QTY))
 
 		' 書式設定
 		objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, CInt(objReadEcrData.HeaderList.Items(1).SubItems(7).Text)) ' 標準
 
 		' 金額列
-		objCell = objSheet.Range(objSheet.Cells(CELL_Y_VALUE, CELL_X_AMT), objSheet.Cells(6 + intSecMax - 1, CELL_X_AMT))
+		objCell = objSheet.Range(objSheet.Cells(CELL_Y_VALUE, CELL_X_AMT), objSheet.Cells(CELL_Y_VALUE + intSecMax - 1, CELL_X_AMT))
 
 		' 書式設定
 		objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(3, CInt(objReadEcrData.HeaderList.Items(1).SubItems(8).Text)) ' 標準
@@ -128,32 +128,32 @@ Public Class ViewTimeClass
 
 		' 各列にトータルをだす
 		' 数量列
-		With objSheet.Cells(5 + intSecMax + 1, CELL_X_QTY)
+		With objSheet.Cells(CELL_Y_TITLE + intSecMax + CELL_Y_TOTALLINE, CELL_X_QTY)
 
 			' 書式設定
 			.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, CInt(objReadEcrData.HeaderList.Items(1).SubItems(7).Text)) ' 標準
 
 			' 計算式の入力
-			.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(6, CELL_X_QTY).Address, objSheet.Cells(5 + intSecMax, CELL_X_QTY).Address)
+			.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(CELL_Y_VALUE, CELL_X_QTY).Address, objSheet.Cells(CELL_Y_TITLE + intSecMax, CELL_X_QTY).Address)
 
 		End With
 
 		' 金額
-		With objSheet.Cells(5 + intSecMax + 1, CELL_X_AMT)
+		With objSheet.Cells(CELL_Y_TITLE + intSecMax + CELL_Y_TOTALLINE, CELL_X_AMT)
 
 			' 書式設定
 			.NumberFormat = CellViewFormatClass.MakeNumberFormat(3, CInt(objReadEcrData.HeaderList.Items(1).SubItems(8).Text)) ' 標準
 
 			' 計算式の入力
-			.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(6, CELL_X_AMT).Address, objSheet.Cells(5 + intSecMax, CELL_X_AMT).Address)
+			.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(CELL_Y_VALUE, CELL_X_AMT).Address, objSheet.Cells(CELL_Y_TITLE + intSecMax, CELL_X_AMT).Address)
 
 		End With
 
 		' フォントを設定する
-		SetFont(objSheet, objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(5 + intSecMax + 1, CELL_X_AMT), False)
+		SetFont(objSheet, objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE + intSecMax + CELL_Y_TOTALLINE, CELL_X_AMT), False)
 
 		'ボタン印刷
-		SetButtonClass.PrintButtonClass.CreateButton(objSheet, 376, 69, String.Format("C{0}:M{1}", 0 + 1, intSecMax + 6))	'印刷するシート範囲は、タイトル行からトータル行まで
+		SetButtonClass.PrintButtonClass.CreateButton(objSheet, 376, 69, String.Format("C{0}:M{1}", 1, intSecMax + 6))	'印刷するシート範囲は、タイトル行からトータル行まで
 		SetButtonClass.GraphButtonClass.CreateButton(objSheet, 376, 110)
 		SetButtonClass.CloseButtonClass.CreateButton(objSheet, 376, 150)
 
@@ -164,18 +164,18 @@ Public Class ViewTimeClass
 		Dim strTitle As String
 		' Only these two graph types build a chart sheet; any other value leaves the report
 		' without one.
-		If GraphClass.GetGraphType(19) = -4111 Then
+		If GraphClass.GetGraphType(19) = Xl.xlCombination Then
 
 			' The range runs from the title row to the last data row across F to H, so the chart
 			' leaves out the total row. With 24 slots this is $F$5:$H$29.
-			strRange0 = String.Format("{0}:{1}", objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, objSheet.Cells(CELL_Y_TITLE + intSecMax, 8).Address)
+			strRange0 = String.Format("{0}:{1}", objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, objSheet.Cells(CELL_Y_TITLE + intSecMax, CELL_X_AMT).Address)
 
 			' グラフシートを作成する
 			GraphClass.CreateGraphSheet(objSheet, argStrSheetName, strRange0, strHeader, MakeStr)
 
-		ElseIf GraphClass.GetGraphType(19) = 5 Then
+		ElseIf GraphClass.GetGraphType(19) = Xl.xlPie Then
 			' 円グラフ
-			strRangeMax = String.Format("{0}:{1}", objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, objSheet.Cells(CELL_Y_TITLE + intSecMax, 7).Address)
+			strRangeMax = String.Format("{0}:{1}", objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, objSheet.Cells(CELL_Y_TITLE + intSecMax, CELL_X_QTY).Address)
 
 			' The pie chart takes only the time and amount columns and skips quantity. With 24
 			' slots this is $F$5:$F$29, $H$5:$H$29.

@@ -97,7 +97,7 @@ namespace TALSALIN.Sale
 
                 // Any failure, including one from the ini readers, is rethrown with the same
                 // generic message.
-                throw new Exception(new MessageClass().GetMessage(0,4) );
+                throw new Exception(new MessageClass().GetMessage(0, (int)MessageClass.ErrNumber.EnvFileError) );
             }
         }
     }

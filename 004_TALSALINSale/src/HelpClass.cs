@@ -36,17 +36,16 @@ namespace TALSALIN.Sale
 					MessageClass cMsg = new MessageClass();
 					// Every failure is thrown as an Exception whose text is the message, so the
 					// outer catch shows one error box instead of letting it escape.
-					throw new System.Exception(cMsg.GetMessage(0, 13)); // ヘルプ表示失敗
+					throw new System.Exception(cMsg.GetMessage(0, (int)MessageClass.ErrNumber.HelpViewError)); // ヘルプ表示失敗
 				}
 
 				// Acrobat Readerの存在有無をチェック
 				RegistryKey rk = Registry.LocalMachine.OpenSubKey("Software\\Classes\\.pdf", false);
-				// A missing .pdf registration key is taken to mean no PDF viewer is installed;
-				// 0,14 is AcrobatRNotInst.
+				// A missing .pdf registration key is taken to mean no PDF viewer is installed.
 				if (rk == null){
 					// メッセージ取得
 					MessageClass cMsg = new MessageClass();
-					throw new System.Exception(cMsg.GetMessage(0, 14)); // Acrobat Reader
+					throw new System.Exception(cMsg.GetMessage(0, (int)MessageClass.ErrNumber.AcrobatRNotInst)); // Acrobat Reader
 				}
 				// The key is only probed for existence and closed at once; its values are never
 				// read.
@@ -58,7 +57,7 @@ namespace TALSALIN.Sale
 				} catch {
 					// メッセージ取得
 					MessageClass cMsg = new MessageClass();
-					throw new System.Exception(cMsg.GetMessage(0, 13)); // ヘルプ表示失敗
+					throw new System.Exception(cMsg.GetMessage(0, (int)MessageClass.ErrNumber.HelpViewError)); // ヘルプ表示失敗
 				}
 			} catch (System.Exception exc){
 				// メッセージボックス表示

@@ -15,8 +15,7 @@ namespace TALSALIN.Sale
 		public enum ErrNumber{
 			/// <summary>
 			/// Error numbers start at 1 and run in declaration order, so inserting a member
-			/// renumbers every later one and breaks callers that pass raw ints such as 0,13 for
-			/// HelpViewError.
+			/// renumbers every later one.
 			/// </summary>
 			EcrError_Retry = 1,		// 通信異常エラー（中断時でも印刷した種別は精算扱い）
 			EcrError_Z,				// 通信異常エラー（中断時、印刷した種別は精算扱いとならない）

@@ -40,7 +40,7 @@ namespace TALSALIN.Sale.IniFile
             {
                 // Fails before any section is read, so the static tables keep their earlier values
                 // when the file is missing.
-                throw new Exception( new MessageClass().GetMessage(0,4) );
+                throw new Exception( new MessageClass().GetMessage(0, (int)MessageClass.ErrNumber.EnvFileError) );
             }
 
             // I 位置決め設定

@@ -43,7 +43,7 @@ namespace TALSALIN.Sale.IniFile
 			}
 			catch
 			{
-				throw new Exception( new MessageClass().GetMessage(0,4) );
+				throw new Exception( new MessageClass().GetMessage(0, (int)MessageClass.ErrNumber.EnvFileError) );
 			}
 		}
 
@@ -59,7 +59,7 @@ namespace TALSALIN.Sale.IniFile
 
 			if( !File.Exists( strFilePath ) )
 			{
-				throw new Exception( new MessageClass().GetMessage(0,4) );
+				throw new Exception( new MessageClass().GetMessage(0, (int)MessageClass.ErrNumber.EnvFileError) );
 			}
 
             return strFilePath;

@@ -62,7 +62,7 @@ namespace TALSALIN.Sale.IniFile
             {
 				// Every failure, including a missing file, is rethrown with one generic message
 				// and the original exception is dropped.
-				throw new Exception( new MessageClass().GetMessage(0,4) );
+				throw new Exception( new MessageClass().GetMessage(0, (int)MessageClass.ErrNumber.EnvFileError) );
 			}
 		}
 
@@ -81,7 +81,7 @@ namespace TALSALIN.Sale.IniFile
 
 			if( !File.Exists( strFilePath ) )
             {
-				throw new Exception( new MessageClass().GetMessage(0,4) );
+				throw new Exception( new MessageClass().GetMessage(0, (int)MessageClass.ErrNumber.EnvFileError) );
 			}
 
             return strFilePath;

@@ -89,7 +89,7 @@ namespace TALSALIN.Sale.IniFile
 		/// </summary>
 		public string[] GetReportNameList()
 		{
-            string[] result = new string[7];
+            string[] result = new string[ReportIdClass.REPORT_COUNT];
             result[0] = CUtilIniClass.TITLE_XZ.KeyTbl.StrFixTotal;
             result[1] = CUtilIniClass.TITLE_XZ.KeyTbl.StrDealing;
             result[2] = CUtilIniClass.TITLE_XZ.KeyTbl.StrPlu;
