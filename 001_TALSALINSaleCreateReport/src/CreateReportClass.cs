@@ -273,18 +273,8 @@ namespace TALSALIN.Sale.CreateReport
             }
             finally
             {
-                int closeFlg;
-                // 帳票が0ならファイルは作成しない
-                if (wNewReport == 0)
-                {
-                    closeFlg = 1;
-                }
-                else
-                {
-                    closeFlg = 0;
-                }
-                // Excel終了
-                CloseExcel(closeFlg != 0);
+                // Excel終了（帳票が0ならファイルは作成しない）
+                CloseExcel(wNewReport == 0);
 
                 // 一時フォルダ削除
                 new TempClass().DelDir(PathClass.RootDir_TALSALIN);

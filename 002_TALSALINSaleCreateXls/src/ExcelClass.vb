@@ -88,10 +88,8 @@ Public Class ExcelClass
     Public Shared Sub CreateBook()
 
         'ブックを再作成する
-        XlBook = XlApp.Application.Workbooks
-        ' Add returns the new workbook and replaces the collection held a line earlier. The book
-        ' starts with one sheet because StartExcel set SheetsInNewWorkbook.
-        XlBook = XlBook.Add
+        ' The book starts with one sheet because StartExcel set SheetsInNewWorkbook.
+        XlBook = XlApp.Application.Workbooks.Add
 
     End Sub
 
@@ -154,8 +152,7 @@ Public Class ExcelClass
 
         Dim XlSheet As Object
 
-        XlSheet = XlBook.Worksheets
-        XlSheet = XlSheet.Add
+        XlSheet = XlBook.Worksheets.Add
         ' The added sheet becomes the active one. Screen updating stays off until CreateEndSheet
         ' runs.
         With XlSheet

@@ -93,7 +93,7 @@ Public Class SetButtonClass
             '　マクロの設定（マクロシートに登録）
             '-------------------------------------------------------------------------------
             '２）印刷プレビューボタン
-            If (argCell Is Nothing = True) Then
+            If argCell Is Nothing Then
                 LoadMacro(argXlSheet.Name, String.Format("{0}_{1}", argXlSheet.Name, BTNNAME))
             Else
                 LoadMacro(argXlSheet.Name, String.Format("{0}_{1}", argXlSheet.Name, BTNNAME), argCell)
@@ -147,9 +147,6 @@ Public Class SetButtonClass
             Dim strMsg As String
 
             strMsg = New MessageClass().GetMessage(0, MessageClass.ErrNumber.PrinterError)
-
-            Dim s_Graph_Sheet As String
-            s_Graph_Sheet = GraphClass.CreateGraphSheetName(argStrName)
 
             xVBComponent = XlBook.VBProject.VBComponents
             objVBComp = xVBComponent.Add(VBEXT_CT_STDMODULE)
@@ -222,9 +219,7 @@ Public Class SetButtonClass
         If Val(XlApp.Application.Version) < 12 Then
 
             '0 = xlButtonControl
-            Dim XlObj As Object = argXlSheet.Shapes.AddFormControl(0, argX, argY, BTNSIZE_WIDTH, BTNSIZE_HEIGHT)
-
-            new_button = XlObj
+            new_button = argXlSheet.Shapes.AddFormControl(0, argX, argY, BTNSIZE_WIDTH, BTNSIZE_HEIGHT)
             new_button.Name = argStrBtnName
             argXlSheet.Shapes(argStrBtnName).Select()
             xlSelec = XlApp.selection

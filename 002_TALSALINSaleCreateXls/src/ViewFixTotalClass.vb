@@ -115,29 +115,27 @@ Public Class ViewFixTotalClass : Inherits ExcelClass
         '-----------------------------------------------------------------------
         'データの表示
         '-----------------------------------------------------------------------
-        xlCell = xlSheet
-        ' xlCell holds the sheet here, not a single cell.
         For intRow = 0 To intItemCount - 1
             ' With program data, names come from the program file by the same row index, and the
             ' quantity and amount fields shift down by one.
             If argStrPgmData Is Nothing Then
                 'レシート№の設定
-                xlCell.Cells(CELL_Y_VALUE + intRow, CELL_X_REC) = objData.DataSecList.Items(intRow).SubItems(0).Text
+                xlSheet.Cells(CELL_Y_VALUE + intRow, CELL_X_REC) = objData.DataSecList.Items(intRow).SubItems(0).Text
                 '業務名称のセット
-                xlCell.Cells(CELL_Y_VALUE + intRow, CELL_X_CHAR) = objData.DataSecList.Items(intRow).SubItems(1).Text.Trim(" "c)
+                xlSheet.Cells(CELL_Y_VALUE + intRow, CELL_X_CHAR) = objData.DataSecList.Items(intRow).SubItems(1).Text.Trim(" "c)
                 '客数のセット
-                xlCell.Cells(CELL_Y_VALUE + intRow, CELL_X_QTY) = CreateQty(objData.DataSecList.Items(intRow).SubItems(2).Text)
+                xlSheet.Cells(CELL_Y_VALUE + intRow, CELL_X_QTY) = CreateQty(objData.DataSecList.Items(intRow).SubItems(2).Text)
                 '売上のセット
-                xlCell.Cells(CELL_Y_VALUE + intRow, CELL_X_AMT) = CreateAmt(objData.DataSecList.Items(intRow).SubItems(3).Text)
+                xlSheet.Cells(CELL_Y_VALUE + intRow, CELL_X_AMT) = CreateAmt(objData.DataSecList.Items(intRow).SubItems(3).Text)
             Else
                 'レシート№の設定
-                xlCell.Cells(CELL_Y_VALUE + intRow, CELL_X_REC) = objData.DataSecList.Items(intRow).SubItems(0).Text
+                xlSheet.Cells(CELL_Y_VALUE + intRow, CELL_X_REC) = objData.DataSecList.Items(intRow).SubItems(0).Text
                 '業務名称のセット
-                xlCell.Cells(CELL_Y_VALUE + intRow, CELL_X_CHAR) = objPgmData.DataSecList.Items(intRow).SubItems(1).Text.Trim(" "c)
+                xlSheet.Cells(CELL_Y_VALUE + intRow, CELL_X_CHAR) = objPgmData.DataSecList.Items(intRow).SubItems(1).Text.Trim(" "c)
                 '客数のセット
-                xlCell.Cells(CELL_Y_VALUE + intRow, CELL_X_QTY) = CreateQty(objData.DataSecList.Items(intRow).SubItems(1).Text)
+                xlSheet.Cells(CELL_Y_VALUE + intRow, CELL_X_QTY) = CreateQty(objData.DataSecList.Items(intRow).SubItems(1).Text)
                 '売上のセット
-                xlCell.Cells(CELL_Y_VALUE + intRow, CELL_X_AMT) = CreateAmt(objData.DataSecList.Items(intRow).SubItems(2).Text)
+                xlSheet.Cells(CELL_Y_VALUE + intRow, CELL_X_AMT) = CreateAmt(objData.DataSecList.Items(intRow).SubItems(2).Text)
             End If
 
             '業務名称が空の場合、該当行を非表示とする
@@ -160,7 +158,6 @@ Public Class ViewFixTotalClass : Inherits ExcelClass
                 Next intColumn
             End If
         Next intRow
-        xlCell = Nothing
 
         '合計項目の売上を設定する
         Call AmtTrim(xlSheet, intItemCount)

@@ -42,7 +42,7 @@ Public Class ViewMonthClass
                                  ByVal argStrXZData As String, ByVal argStrPgmData As String, _
                                  ByVal argStrXZ As String, ByVal argStrDailyPT As String)
 
-        Dim objSheet As [Object]
+        Dim objSheet As Object
         Dim ecrData As ReadEcrDataClass
 
         ' エクセル新規作成
@@ -81,24 +81,24 @@ Public Class ViewMonthClass
         '-----------------------------------------------------------------------
         ' ヘッダー罫線セット
         '-----------------------------------------------------------------------
-        TALSALIN.Sale.CreateXls.ExcelClass.DrawLine(objSheet, objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE + intRecCnt + 1, CELL_X_AMT))
+        DrawLine(objSheet, objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE + intRecCnt + 1, CELL_X_AMT))
 
         '-----------------------------------------------------------------------
         '***** 縦罫線をセット
         '-----------------------------------------------------------------------
         objSheet.Range(objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), _
-                       objSheet.Cells(CELL_Y_TITLE, CELL_X_AMT)).Borders(TALSALIN.Sale.CreateXls.ExcelClass.Xl.xlBottom).LineStyle = TALSALIN.Sale.CreateXls.ExcelClass.Xl.xlDouble
+                       objSheet.Cells(CELL_Y_TITLE, CELL_X_AMT)).Borders(Xl.xlBottom).LineStyle = Xl.xlDouble
 
         ' The total row is one row below the last data row. The double top border separates it
         ' from the data.
         objSheet.Range(objSheet.Cells(CELL_Y_TITLE + intRecCnt + 1, CELL_X_TOTAL), _
-                       objSheet.Cells(CELL_Y_TITLE + intRecCnt + 1, CELL_X_AMT)).Borders(TALSALIN.Sale.CreateXls.ExcelClass.Xl.xlTop).LineStyle = TALSALIN.Sale.CreateXls.ExcelClass.Xl.xlDouble
+                       objSheet.Cells(CELL_Y_TITLE + intRecCnt + 1, CELL_X_AMT)).Borders(Xl.xlTop).LineStyle = Xl.xlDouble
 
         '-----------------------------------------------------------------------
         ' 項目生成
         '-----------------------------------------------------------------------
         Dim strTitles() As String
-        Dim Cell As [Object]
+        Dim Cell As Object
 
         ' リスト取得
         strTitles = (New ListItemClass).GetListItem(20)  ' 項目名称称
@@ -152,7 +152,7 @@ Public Class ViewMonthClass
         '-----------------------------------------------------------------------
         ' 合計行のセット
         '-----------------------------------------------------------------------
-        Dim ObjCell As [Object]
+        Dim ObjCell As Object
 
         ' 客数
         ObjCell = objSheet.Cells(CELL_Y_TITLE + intRecCnt + 1, CELL_X_QTY)

@@ -78,10 +78,10 @@ namespace TALSALIN.Sale
                 string target = StoreIniClass.StrTarget;
                 
                 // for .Net 2002-11-1 add
-                StrRootDir_TALSALIN = strRoot.ToString();
+                StrRootDir_TALSALIN = strRoot;
                 // The static fields are set before the checks, so on failure they still hold the
                 // new, invalid paths.
-                StrRootDir = string.Format("{0}\\{1}\\{2}",strRoot, store.ToString(), target.ToString());
+                StrRootDir = string.Format("{0}\\{1}\\{2}",strRoot, store, target);
                 if (!Directory.Exists(StrRootDir_TALSALIN))
                 {
                     throw new Exception();

@@ -51,7 +51,7 @@ namespace TALSALIN.Sale.IniFile
                     GetFullPath(argStrCurrent)
                 );
                 StrTarget = buf.ToString();
-                if( StrTarget.ToString().Length == 0 )
+                if( StrTarget.Length == 0 )
                 {
                     throw new Exception();
                 }
