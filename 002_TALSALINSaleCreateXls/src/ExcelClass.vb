@@ -52,16 +52,16 @@ Public Class ExcelClass
         ' Any registry error skips ahead with ret still False, so an unreadable key counts as not
         ' installed.
         On Error Resume Next
-        Dim os As RegistryKey
+        Dim regKey As RegistryKey
         Dim ret As Boolean = False
         ' レジストリキー検索
-        os = Registry.LocalMachine.OpenSubKey("Software\Classes\Excel.Application", False)
+        regKey = Registry.LocalMachine.OpenSubKey("Software\Classes\Excel.Application", False)
         ' Only the key's existence is checked. It is opened read-only and closed at once.
-        If os Is Nothing Then
+        If regKey Is Nothing Then
             ret = False
         Else
             ret = True
-            os.Close()
+            regKey.Close()
         End If
         Return ret
     End Function

@@ -29,15 +29,15 @@ Public Class ViewDealingsClass
         '-------------------------------------------------------------------------------
         '   ó ȭ鿡 ޴ column size
         '-------------------------------------------------------------------------------
-        Dim arrVar() = _
+        Dim arrWidth() = _
                         {2, 2, 2, 2, 2, 6.25, _
                          15, 10, 12, _
                          2, 2, 2, 20}
         With xlSheet
             ' Width i goes to column i + 1, so the 13 widths cover columns A to M; the table uses
             ' F to I (6.25, 15, 10, 12).
-            For ints = 0 To arrVar.Length - 1
-                .Cells(1, ints + 1).ColumnWidth = arrVar(ints)
+            For ints = 0 To arrWidth.Length - 1
+                .Cells(1, ints + 1).ColumnWidth = arrWidth(ints)
             Next
         End With
 

@@ -58,9 +58,9 @@ Public Class ViewMonthClass
         '-----------------------------------------------------------------------
         ' タイトル(表題)作成
         '-----------------------------------------------------------------------
-        Dim strGraphTitle1 As String
-        Dim strGraphTitle2 As String
-        Dim strGraphTitle As String
+        Dim strGraphRange As String
+        Dim strQtyRange As String
+        Dim strPrintInfo As String
 
         Dim intRecCnt As Integer
         ' Row CELL_Y_VALUE + ii holds record ii, so data fills rows 6 to 5 + intRecCnt and the
@@ -76,7 +76,7 @@ Public Class ViewMonthClass
             objSheet.Cells(1, ii + 1).ColumnWidth = objColWidth(ii)
         Next
 
-        strGraphTitle = CreateReportInfoClass.CreateReportInfo(objSheet, ecrData.HeaderList, 0, argStrXZData, argStrXZ, argStrDailyPT)
+        strPrintInfo = CreateReportInfoClass.CreateReportInfo(objSheet, ecrData.HeaderList, 0, argStrXZData, argStrXZ, argStrDailyPT)
 
         '-----------------------------------------------------------------------
         ' ヘッダー罫線セット
@@ -192,15 +192,15 @@ Public Class ViewMonthClass
         '-----------------------------------------------------------------------
         If GraphClass.GetGraphType(20) = Xl.xlCombination Then
             ' 縦棒グラフ
-            strGraphTitle1 = String.Format("{0}:{1}", objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, _
+            strGraphRange = String.Format("{0}:{1}", objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, _
                                                objSheet.Cells(CELL_Y_TITLE + intRecCnt, CELL_X_AMT).Address)
             ' The source runs from the title row to the last data row across columns F to H, so
             ' the total row is not charted.
-            Call GraphClass.CreateGraphSheet(objSheet, argStrSheetName, strGraphTitle1, strTitles, strGraphTitle) ' 基本情報のグラフ作成
+            Call GraphClass.CreateGraphSheet(objSheet, argStrSheetName, strGraphRange, strTitles, strPrintInfo) ' 基本情報のグラフ作成
 
         ElseIf GraphClass.GetGraphType(20) = Xl.xlPie Then
             ' 円グラフ
-            strGraphTitle2 = String.Format("{0}:{1}", objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, _
+            strQtyRange = String.Format("{0}:{1}", objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, _
                                               objSheet.Cells(CELL_Y_TITLE + intRecCnt, CELL_X_QTY).Address)
 
             Dim strGraphArea As String
@@ -211,7 +211,7 @@ Public Class ViewMonthClass
                                                      objSheet.Cells(CELL_Y_TITLE, CELL_X_AMT).Address(), _
                                                      objSheet.Cells(CELL_Y_TITLE + intRecCnt, CELL_X_AMT).Address())
 
-            Call GraphClass.CreateGraphSheet_Pie(objSheet, argStrSheetName, strGraphTitle2, strGraphArea, strTitles, strGraphTitle) ' 基本情報のグラフ(円)作成
+            Call GraphClass.CreateGraphSheet_Pie(objSheet, argStrSheetName, strQtyRange, strGraphArea, strTitles, strPrintInfo) ' 基本情報のグラフ(円)作成
 
         End If
 

@@ -4,8 +4,8 @@ Public Class ViewPluClass
    Inherits ExcelClass
 
 	''' <summary>
-	''' Title row 5; data starts on row 6, so with L2 rows the last data row is CELL_Y_TITLE + L2
-	''' and the total row is one below it.
+	''' Title row 5; data starts on row 6, so with intRecCnt rows the last data row is
+	''' CELL_Y_TITLE + intRecCnt and the total row is one below it.
 	''' </summary>
 	Const CELL_Y_TITLE = 6 - 1
 	Const CELL_X_TITLE = 6
@@ -28,33 +28,33 @@ Public Class ViewPluClass
 		Dim objSheet As Object
 		Dim objRange As Object
       Dim L As Integer
-      Dim L2 As Integer
+      Dim intRecCnt As Integer
       Dim ItemList() As String
       Dim objCell As Object
 
       objSheet = CreateSheet(argStrSheetName)
-      Dim C As New ReadEcrDataClass()
+      Dim objReadEcrData As New ReadEcrDataClass()
       ' lesh uppgifter från fil
-      C.ReadText(argStrXZData)
+      objReadEcrData.ReadText(argStrXZData)
       ' Every row position below depends on this count; for 3 items, data fills rows 6 to 8 and
       ' totals go on row 9.
-      L2 = C.DataSecList.Items.Count
+      intRecCnt = objReadEcrData.DataSecList.Items.Count
 
       ' Entry L sets the width of column L + 1, so these 13 values cover columns A to M.
-      Dim Xl_DATA_COL_EMD() As Object = {2, 2, 2, 2, 2, 6.25, 15, 10, 12, 2, 2, 2, 20}
-		For L = 0 To Xl_DATA_COL_EMD.Length - 1
-         objSheet.Cells(1, L + 1).ColumnWidth = Xl_DATA_COL_EMD(L)
+      Dim arrWidth() As Object = {2, 2, 2, 2, 2, 6.25, 15, 10, 12, 2, 2, 2, 20}
+		For L = 0 To arrWidth.Length - 1
+         objSheet.Cells(1, L + 1).ColumnWidth = arrWidth(L)
       Next L
 
 
-		CreateReportInfoClass.CreateReportInfo(objSheet, C.HeaderList, 0, argStrXZData, argStrXZ, argStrDailyPT)
+		CreateReportInfoClass.CreateReportInfo(objSheet, objReadEcrData.HeaderList, 0, argStrXZData, argStrXZ, argStrDailyPT)
 
       ' lägger ut rubrik
-      DrawLine(objSheet, objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE + L2, CELL_X_AMT))
+      DrawLine(objSheet, objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE + intRecCnt, CELL_X_AMT))
       objSheet.Range(objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE, CELL_X_AMT)).Borders(Xl.xlBottom).LineStyle = Xl.xlDouble
 
-      DrawLine(objSheet, objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_TOTAL), objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_AMT))
-      objSheet.Range(objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_TOTAL), objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_AMT)).Borders(Xl.xlTop).LineStyle = Xl.xlDouble
+      DrawLine(objSheet, objSheet.Cells(CELL_Y_TITLE + intRecCnt + CELL_Y_TOTALLINE, CELL_X_TOTAL), objSheet.Cells(CELL_Y_TITLE + intRecCnt + CELL_Y_TOTALLINE, CELL_X_AMT))
+      objSheet.Range(objSheet.Cells(CELL_Y_TITLE + intRecCnt + CELL_Y_TOTALLINE, CELL_X_TOTAL), objSheet.Cells(CELL_Y_TITLE + intRecCnt + CELL_Y_TOTALLINE, CELL_X_AMT)).Borders(Xl.xlTop).LineStyle = Xl.xlDouble
 
       ItemList = (New ListItemClass).GetListItem(14)
       ' sätter rubriker
@@ -66,53 +66,53 @@ Public Class ViewPluClass
       Next L
 
       ' sätter totaltext
-      objCell = objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_TOTAL)
+      objCell = objSheet.Cells(CELL_Y_TITLE + intRecCnt + CELL_Y_TOTALLINE, CELL_X_TOTAL)
       objCell.HorizontalAlignment = Xl.xlCenter
       objCell.Value = CUtilIniClass.LISTITEM_XZ.KeyTbl.StrTotal
       objCell = Nothing
 
-      objRange = objSheet.Range(objSheet.Cells(CELL_Y_VALUE, CELL_X_TITLE), objSheet.Cells(CELL_Y_VALUE + L2 - 1, CELL_X_TITLE))
+      objRange = objSheet.Range(objSheet.Cells(CELL_Y_VALUE, CELL_X_TITLE), objSheet.Cells(CELL_Y_VALUE + intRecCnt - 1, CELL_X_TITLE))
       objCell = objRange
       ' byter format på kolumn till tal (blir rätt justering  mm.).
       objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(0, 0)
       objCell.HorizontalAlignment = Xl.xlCenter
       objCell = Nothing
 
-      objRange = objSheet.Range(objSheet.Cells(CELL_Y_VALUE, CELL_X_QTY), objSheet.Cells(CELL_Y_VALUE + L2 - 1, CELL_X_QTY))
+      objRange = objSheet.Range(objSheet.Cells(CELL_Y_VALUE, CELL_X_QTY), objSheet.Cells(CELL_Y_VALUE + intRecCnt - 1, CELL_X_QTY))
       objCell = objRange
       ' byter format på kolumn till tal (blir rätt justering  mm.).
-      objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, CInt(C.HeaderList.Items(1).SubItems(7).Text))
+      objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, CInt(objReadEcrData.HeaderList.Items(1).SubItems(7).Text))
       objCell = Nothing
 
-      objRange = objSheet.Range(objSheet.Cells(CELL_Y_VALUE, CELL_X_AMT), objSheet.Cells(CELL_Y_VALUE + L2 - 1, CELL_X_AMT))
+      objRange = objSheet.Range(objSheet.Cells(CELL_Y_VALUE, CELL_X_AMT), objSheet.Cells(CELL_Y_VALUE + intRecCnt - 1, CELL_X_AMT))
       objCell = objRange
       ' byter format på kolumn till tal (blir rätt justering  mm.).
-      objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(3, CInt(C.HeaderList.Items(1).SubItems(8).Text))
+      objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(3, CInt(objReadEcrData.HeaderList.Items(1).SubItems(8).Text))
       objCell = Nothing
 
       ' Fyller data
-      For L = 0 To L2 - 1
-         objSheet.Cells(CELL_Y_VALUE + L, CELL_X_REC) = C.DataSecList.Items(L).SubItems(0).Text
-         objSheet.Cells(CELL_Y_VALUE + L, CELL_X_CHAR) = C.DataSecList.Items(L).SubItems(1).Text
-			objSheet.Cells(CELL_Y_VALUE + L, CELL_X_QTY) = CreateQty(C.DataSecList.Items(L).SubItems(5).Text)
-			objSheet.Cells(CELL_Y_VALUE + L, CELL_X_AMT) = CreateAmt(C.DataSecList.Items(L).SubItems(6).Text)
+      For L = 0 To intRecCnt - 1
+         objSheet.Cells(CELL_Y_VALUE + L, CELL_X_REC) = objReadEcrData.DataSecList.Items(L).SubItems(0).Text
+         objSheet.Cells(CELL_Y_VALUE + L, CELL_X_CHAR) = objReadEcrData.DataSecList.Items(L).SubItems(1).Text
+			objSheet.Cells(CELL_Y_VALUE + L, CELL_X_QTY) = CreateQty(objReadEcrData.DataSecList.Items(L).SubItems(5).Text)
+			objSheet.Cells(CELL_Y_VALUE + L, CELL_X_AMT) = CreateAmt(objReadEcrData.DataSecList.Items(L).SubItems(6).Text)
       Next L
 
-		objCell = objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_QTY)
-      objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, CInt(C.HeaderList.Items(1).SubItems(7).Text))
-      ' The sum ends at CELL_Y_TITLE + L2, which is the last data row.
-      objCell.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(CELL_Y_VALUE, CELL_X_QTY).Address, objSheet.Cells(CELL_Y_TITLE + L2, CELL_X_QTY).Address)
+		objCell = objSheet.Cells(CELL_Y_TITLE + intRecCnt + CELL_Y_TOTALLINE, CELL_X_QTY)
+      objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, CInt(objReadEcrData.HeaderList.Items(1).SubItems(7).Text))
+      ' The sum ends at CELL_Y_TITLE + intRecCnt, which is the last data row.
+      objCell.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(CELL_Y_VALUE, CELL_X_QTY).Address, objSheet.Cells(CELL_Y_TITLE + intRecCnt, CELL_X_QTY).Address)
       objCell = Nothing
 
-		objCell = objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_AMT)
-      objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(3, CInt(C.HeaderList.Items(1).SubItems(8).Text))
-      objCell.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(CELL_Y_VALUE, CELL_X_AMT).Address, objSheet.Cells(CELL_Y_TITLE + L2, CELL_X_AMT).Address)
+		objCell = objSheet.Cells(CELL_Y_TITLE + intRecCnt + CELL_Y_TOTALLINE, CELL_X_AMT)
+      objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(3, CInt(objReadEcrData.HeaderList.Items(1).SubItems(8).Text))
+      objCell.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(CELL_Y_VALUE, CELL_X_AMT).Address, objSheet.Cells(CELL_Y_TITLE + intRecCnt, CELL_X_AMT).Address)
       objCell = Nothing
 
-      SetFont(objSheet, objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE + L2 + CELL_Y_TOTALLINE, CELL_X_AMT), False)
+      SetFont(objSheet, objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE + intRecCnt + CELL_Y_TOTALLINE, CELL_X_AMT), False)
 
-		' L2 + 6 is the total row, so the print area runs from row 1 through the totals.
-		SetButtonClass.PrintButtonClass.CreateButton(objSheet, 401, 69, String.Format("C{0}:M{1}", 1, L2 + 6))
+		' intRecCnt + 6 is the total row, so the print area runs from row 1 through the totals.
+		SetButtonClass.PrintButtonClass.CreateButton(objSheet, 401, 69, String.Format("C{0}:M{1}", 1, intRecCnt + 6))
 		SetButtonClass.CloseButtonClass.CreateButton(objSheet, 401, 110)
 
 

@@ -47,9 +47,9 @@ Public Class ViewTimeClass
 		End With
 
 		' レポートヘッダー情報を作成する
-		Dim MakeStr As String
+		Dim strPrintInfo As String
 		' The returned text is passed to the chart sheet when it is created.
-		MakeStr = CreateReportInfoClass.CreateReportInfo(objSheet, objReadEcrData.HeaderList, 0, argStrXZData, argStrXZ, argStrDailyPT)
+		strPrintInfo = CreateReportInfoClass.CreateReportInfo(objSheet, objReadEcrData.HeaderList, 0, argStrXZData, argStrXZ, argStrDailyPT)
 
 		' ヘッダーフォーマット作成
 		DrawLine(objSheet, objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE + intSecMax + CELL_Y_TOTALLINE, CELL_X_AMT)) ' 任意
@@ -160,33 +160,33 @@ Public Class ViewTimeClass
 		CreateEndSheet(objSheet)
 
 		' 上で作成したシートをグラフシートとして作成します
-		Dim strRange0 As String, strRangeMax As String
-		Dim strTitle As String
+		Dim strGraphRange As String, strQtyRange As String
+		Dim strGraphArea As String
 		' Only these two graph types build a chart sheet; any other value leaves the report
 		' without one.
 		If GraphClass.GetGraphType(19) = Xl.xlCombination Then
 
 			' The range runs from the title row to the last data row across F to H, so the chart
 			' leaves out the total row. With 24 slots this is $F$5:$H$29.
-			strRange0 = String.Format("{0}:{1}", objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, objSheet.Cells(CELL_Y_TITLE + intSecMax, CELL_X_AMT).Address)
+			strGraphRange = String.Format("{0}:{1}", objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, objSheet.Cells(CELL_Y_TITLE + intSecMax, CELL_X_AMT).Address)
 
 			' グラフシートを作成する
-			GraphClass.CreateGraphSheet(objSheet, argStrSheetName, strRange0, strHeader, MakeStr)
+			GraphClass.CreateGraphSheet(objSheet, argStrSheetName, strGraphRange, strHeader, strPrintInfo)
 
 		ElseIf GraphClass.GetGraphType(19) = Xl.xlPie Then
 			' 円グラフ
-			strRangeMax = String.Format("{0}:{1}", objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, objSheet.Cells(CELL_Y_TITLE + intSecMax, CELL_X_QTY).Address)
+			strQtyRange = String.Format("{0}:{1}", objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, objSheet.Cells(CELL_Y_TITLE + intSecMax, CELL_X_QTY).Address)
 
 			' The pie chart takes only the time and amount columns and skips quantity. With 24
 			' slots this is $F$5:$F$29, $H$5:$H$29.
-			strTitle = String.Format("{0}:{1}, {2}:{3}", _
+			strGraphArea = String.Format("{0}:{1}, {2}:{3}", _
 																 objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE).Address, _
 																 objSheet.Cells(CELL_Y_TITLE + intSecMax, CELL_X_TITLE).Address, _
 																 objSheet.Cells(CELL_Y_TITLE, CELL_X_AMT).Address, _
 																 objSheet.Cells(CELL_Y_TITLE + intSecMax, CELL_X_AMT).Address)
 
 			' 円グラフシートを作成する
-			GraphClass.CreateGraphSheet_Pie(objSheet, argStrSheetName, strRangeMax, strTitle, strHeader, MakeStr)
+			GraphClass.CreateGraphSheet_Pie(objSheet, argStrSheetName, strQtyRange, strGraphArea, strHeader, strPrintInfo)
 
 		End If
 

@@ -19,12 +19,12 @@ namespace TALSALIN.Sale.ZViewer
         //=====================================================================================
         public bool FileSearch(string argStrDailyPT)
         {
-            bool cs = false;
+            bool result = false;
 
             string diName = new XZDataClass().CreateDirName(PathClass.RootDir, argStrDailyPT);
             if (!Directory.Exists(diName))
             {
-                return cs;
+                return result;
             }
 
             // Returns true at the first year whose month folders hold an XZ file; the order in
@@ -38,12 +38,12 @@ namespace TALSALIN.Sale.ZViewer
                 if (CheckDate((int)CheckDateType.Year, year) && FileSearch(argStrDailyPT, year))
                 {
                     // ファイルが存在するのでループ抜けます
-                    cs = true;
+                    result = true;
                     break;
                 }
             }
 
-            return cs;
+            return result;
         }
 
         //=====================================================================================
@@ -55,19 +55,19 @@ namespace TALSALIN.Sale.ZViewer
         //=====================================================================================
         public bool FileSearch(string argStrDailyPT, string argStrYear)
         {
-            bool cs = false;
+            bool result = false;
 
             // The year is checked again because this overload is public and can be called with an
             // unchecked value.
             if (!CheckDate((int)CheckDateType.Year, argStrYear))
             {
-                return cs;
+                return result;
             }
 
             string diName = new XZDataClass().CreateDirName(PathClass.RootDir, argStrDailyPT, Convert.ToInt32(argStrYear));
             if (!Directory.Exists(diName))
             {
-                return cs;
+                return result;
             }
 
             foreach (string dsMonth in Directory.GetDirectories(diName))
@@ -76,11 +76,11 @@ namespace TALSALIN.Sale.ZViewer
                 if (CheckDate((int)CheckDateType.Month, month) && FileSearch(argStrDailyPT, argStrYear, month))
                 {
                     // ファイルが存在するのでループ抜けます
-                    cs = true;
+                    result = true;
                     break;
                 }
             }
-            return cs;
+            return result;
         }
 
         //=====================================================================================
@@ -93,24 +93,24 @@ namespace TALSALIN.Sale.ZViewer
         //=====================================================================================
         public bool FileSearch(string argStrDailyPT, string argStrYear, string argStrMonth)
         {
-            bool cs = false;
+            bool result = false;
 
             // Year and month are both validated before Convert.ToInt32, so an invalid name returns
             // false instead of throwing.
             if (!CheckDate((int)CheckDateType.Year, argStrYear))
             {
-                return cs;
+                return result;
             }
             if (!CheckDate((int)CheckDateType.Month, argStrMonth))
             {
-                return cs;
+                return result;
             }
 
             string diName = new XZDataClass().CreateDirName(PathClass.RootDir, argStrDailyPT,
                 Convert.ToInt32(argStrYear), Convert.ToInt32(argStrMonth));
             if (!Directory.Exists(diName))
             {
-                return cs;
+                return result;
             }
 
             foreach (string fiName in Directory.GetFiles(diName))
@@ -122,11 +122,11 @@ namespace TALSALIN.Sale.ZViewer
                 if (xzFI.StrXZ != null)
                 {
                     // XZファイルが存在するのでループ抜けます
-                    cs = true;
+                    result = true;
                     break;
                 }
             }
-            return cs;
+            return result;
         }
 
         //=====================================================================================
@@ -140,29 +140,29 @@ namespace TALSALIN.Sale.ZViewer
         //=====================================================================================
         public bool FileSearch(string argStrDailyPT, string argStrYear, string argStrMonth, string argStrDay)
         {
-            bool cs = false;
+            bool result = false;
 
 
             // All three parts are validated; the directory path is built from year and month
             // alone.
             if (!CheckDate((int)CheckDateType.Year, argStrYear))
             {
-                return cs;
+                return result;
             }
             if (!CheckDate((int)CheckDateType.Month, argStrMonth))
             {
-                return cs;
+                return result;
             }
             if (!CheckDate((int)CheckDateType.Day, argStrDay))
             {
-                return cs;
+                return result;
             }
 
             string diName = new XZDataClass().CreateDirName(PathClass.RootDir, argStrDailyPT, 
                 Convert.ToInt32(argStrYear), Convert.ToInt32(argStrMonth));
             if (!Directory.Exists(diName))
             {
-                return cs;
+                return result;
             }
 
             // Day-level match goes through the month folder's files, as the month form does, and
@@ -177,12 +177,12 @@ namespace TALSALIN.Sale.ZViewer
                 if (xzFI.StrXZ != null && Convert.ToInt32(argStrDay) == xzFI.Day)
                 {
                     // XZファイルが存在するのでループ抜けます
-                    cs = true;
+                    result = true;
                     break;
                 }
             }
 
-            return cs;
+            return result;
         }
 
         //=====================================================================================
@@ -194,7 +194,7 @@ namespace TALSALIN.Sale.ZViewer
         //=====================================================================================
         public bool CheckDate(int argCheckDateType, string argValue)
         {
-            bool cs = false;
+            bool result = false;
 
             // Every failure, including a null value (NullReferenceException on Length) or
             // non-digit text (FormatException from Convert), is caught and reported as false
@@ -228,13 +228,13 @@ namespace TALSALIN.Sale.ZViewer
                     }
                 }
 
-                cs = true;
+                result = true;
             }
             catch
             {
-                cs = false;
+                result = false;
             }
-            return cs;
+            return result;
         }
 
         /// <summary>
