@@ -27,7 +27,7 @@ Public Class ViewDealingsClass
         End If
 
         '-------------------------------------------------------------------------------
-        '   ó ȭ鿡 ޴ column size
+        '   列幅の設定
         '-------------------------------------------------------------------------------
         Dim arrWidth() = _
                         {2, 2, 2, 2, 2, 6.25, _
@@ -42,25 +42,25 @@ Public Class ViewDealingsClass
         End With
 
         '---------------------------------------------------------------------------
-        ' Ʋ
+        ' 帳票ヘッダ情報
         '---------------------------------------------------------------------------
         CreateReportInfoClass.CreateReportInfo(xlSheet, objXZData.HeaderList, 0, argStrXZData, argStrXZ, argStrDailyPT)
 
         '----------------------------------------------------------------------------
-        '   Ÿ Ʈ  .
+        '   罫線の描画
         '----------------------------------------------------------------------------
         DrawLine(xlSheet, _
                  xlSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), _
                  xlSheet.Cells(CELL_Y_TITLE + intRecCount, CELL_X_AMT))
 
-        'Ÿ  
+        'タイトル行の下部罫線
         With xlSheet.Range(xlSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE) _
                            , xlSheet.Cells(CELL_Y_TITLE, CELL_X_AMT))
             .Borders(Xl.xlBottom).LineStyle = Xl.xlDouble
         End With
 
-        'Ÿ Ʈ  .
-        Dim arrTitle() As String = New IniFile.ListItemClass().GetListItem(12)    'Ŀǥ  12
+        'タイトルのセット
+        Dim arrTitle() As String = New IniFile.ListItemClass().GetListItem(12)    '取引点数の項目名
         For ints = 0 To arrTitle.Length - 1
             With xlSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE + ints)
                 .Value = arrTitle(ints)
@@ -92,11 +92,11 @@ Public Class ViewDealingsClass
                             3, CInt(objXZData.HeaderList.Items(1).SubItems(8).Text))
         End With
 
-        '  Ÿ. Item, Rec, char     
+        ' データの表示
         With xlSheet
             For ints = 0 To intRecCount - 1
                 '------------------------------------------------------------------------        
-                'ines( Ÿ) Value , Qty Value,  Amt Value
+                ' No.、名称、数量、金額
                 If (argStrPgmData Is Nothing) Then
                     .Cells(CELL_Y_VALUE + ints, CELL_X_TITLE) = objXZData.DataSecList.Items(ints).SubItems(0).Text  'NO
                     .Cells(CELL_Y_VALUE + ints, CELL_X_CHAR) = objXZData.DataSecList.Items(ints).SubItems(1).Text.Trim(" "c)    '  CHAR
@@ -124,21 +124,21 @@ Public Class ViewDealingsClass
         End With
 
         '-----------------------------------------------------------------------------
-        '   Ÿ  .
+        '   フォントの設定
         '-----------------------------------------------------------------------------
         SetFont(xlSheet, xlSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), _
                 xlSheet.Cells(CELL_Y_TITLE + intRecCount, CELL_X_AMT), False)
 
         '------------------------------------------------------------------------------
-        ' ư ġ
+        ' ボタンの設定
         '------------------------------------------------------------------------------
         '-------------------------------------------------------------------------------
-        ' Ʈ ư ġ
+        ' 印刷ボタン
         '-------------------------------------------------------------------------------
         SetButtonClass.PrintButtonClass.CreateButton(xlSheet, 401, 69, _
                                                       String.Format("C{0}:M{1}", 1, intRecCount + 6))
         '------------------------------------------------------------------------------
-        ' ݱ ư ġ
+        ' 閉じるボタン
         '------------------------------------------------------------------------------
         SetButtonClass.CloseButtonClass.CreateButton(xlSheet, 401, 110)
         CreateEndSheet(xlSheet)

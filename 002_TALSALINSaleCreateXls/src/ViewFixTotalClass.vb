@@ -15,12 +15,12 @@ Public Class ViewFixTotalClass : Inherits ExcelClass
     Private Const CELL_X_AMT As Integer = 9                         '金額（売上）
 
     '-----------------------------------------------------------------------
-    '機能：月報(月合計)帳票を表示する
+    '機能：固定合計帳票を表示する
     '引数：argStrSheetName  : シート名
     '　　：argStrXZData　　: XZデータファイルパス
     '　　：argStrPgmData　 : プログラムデータファイルパス
     '　　：argStrXZ         : 印刷モード("X"：X集計、"Z"：Z集計)
-    '　　：argStrDailyPT    : 印刷モード("N"：日計表、"M"：月計表)
+    '　　：argStrDailyPT    : DAILY/PT1/PT2
     '-----------------------------------------------------------------------
     Public Shared Sub ViewReport(ByVal argStrSheetName As String, _
                                  ByVal argStrXZData As String, _

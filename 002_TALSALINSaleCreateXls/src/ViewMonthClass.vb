@@ -7,7 +7,7 @@ Imports Microsoft.VisualBasic
 ''' 
 ''' -----------------------------------------------------------------------------
 ''' <summary>
-'''   月結帳表の生成
+'''   月計帳票の生成
 ''' </summary>
 ''' -----------------------------------------------------------------------------
 Public Class ViewMonthClass
@@ -32,7 +32,7 @@ Public Class ViewMonthClass
 
 
     '''=========================================================================
-    '''<summary>月結帳表を作成する</summary>
+    '''<summary>月計帳票を作成する</summary>
     '''<param name="argStrSheetName">シート名</param>
     '''<param name="argStrXZData">データファイル名</param>
     '''<param name="argStrPgmData">プログラムファイル名</param>
@@ -101,7 +101,7 @@ Public Class ViewMonthClass
         Dim Cell As Object
 
         ' リスト取得
-        strTitles = (New ListItemClass).GetListItem(20)  ' 項目名称称
+        strTitles = (New ListItemClass).GetListItem(20)  ' 項目名称
 
         ' セット
         For ii As Integer = 0 To strTitles.Length - 1

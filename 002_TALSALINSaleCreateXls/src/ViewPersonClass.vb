@@ -68,18 +68,18 @@ Public Class ViewPersonClass
             For i = 0 To nRptCount - 1
                 If argStrPgmData Is Nothing Then
                     .Cells(CELL_Y_VALUE + i, CELL_X_TITLE) = objReadrpt.DataSecList.Items(i).SubItems(0).Text
-                    .Cells(CELL_Y_VALUE + i, CELL_X_CHAR).Value = objReadrpt.DataSecList.Items(i).SubItems(1).Text  'レート
-                    .Cells(CELL_Y_VALUE + i, CELL_X_QTY) = ExcelClass.CreateQty(objReadrpt.DataSecList.Items(i).SubItems(4).Text)  '本日
-                    .Cells(CELL_Y_VALUE + i, CELL_X_AMT) = ExcelClass.CreateAmt(objReadrpt.DataSecList.Items(i).SubItems(5).Text)   '計算書
+                    .Cells(CELL_Y_VALUE + i, CELL_X_CHAR).Value = objReadrpt.DataSecList.Items(i).SubItems(1).Text  '名称
+                    .Cells(CELL_Y_VALUE + i, CELL_X_QTY) = ExcelClass.CreateQty(objReadrpt.DataSecList.Items(i).SubItems(4).Text)  '数量
+                    .Cells(CELL_Y_VALUE + i, CELL_X_AMT) = ExcelClass.CreateAmt(objReadrpt.DataSecList.Items(i).SubItems(5).Text)   '金額
                 Else
                     .Cells(CELL_Y_VALUE + i, CELL_X_TITLE) = objReadrpt.DataSecList.Items(i).SubItems(0).Text
-                    ' Program data supplies the rate at the same index, so its list must hold at
+                    ' Program data supplies the name at the same index, so its list must hold at
                     ' least nRptCount entries in the same order as the report data.
-                    .Cells(CELL_Y_VALUE + i, CELL_X_CHAR).Value = objReadPgm.DataSecList.Items(i).SubItems(1).Text  'レート
+                    .Cells(CELL_Y_VALUE + i, CELL_X_CHAR).Value = objReadPgm.DataSecList.Items(i).SubItems(1).Text  '名称
                     ' Without program data, quantity and amount come from subitems 4 and 5. With
                     ' it, they come from subitems 1 and 2.
-                    .Cells(CELL_Y_VALUE + i, CELL_X_QTY) = ExcelClass.CreateQty(objReadrpt.DataSecList.Items(i).SubItems(1).Text)  '本日
-                    .Cells(CELL_Y_VALUE + i, CELL_X_AMT) = ExcelClass.CreateAmt(objReadrpt.DataSecList.Items(i).SubItems(2).Text)   '計算書
+                    .Cells(CELL_Y_VALUE + i, CELL_X_QTY) = ExcelClass.CreateQty(objReadrpt.DataSecList.Items(i).SubItems(1).Text)  '数量
+                    .Cells(CELL_Y_VALUE + i, CELL_X_AMT) = ExcelClass.CreateAmt(objReadrpt.DataSecList.Items(i).SubItems(2).Text)   '金額
                 End If
             Next
         End With

@@ -34,7 +34,7 @@ Public Class ViewPluClass
 
       objSheet = CreateSheet(argStrSheetName)
       Dim objReadEcrData As New ReadEcrDataClass()
-      ' lesh uppgifter från fil
+      ' テキストファイルを読み込む
       objReadEcrData.ReadText(argStrXZData)
       ' Every row position below depends on this count; for 3 items, data fills rows 6 to 8 and
       ' totals go on row 9.
@@ -49,7 +49,7 @@ Public Class ViewPluClass
 
 		CreateReportInfoClass.CreateReportInfo(objSheet, objReadEcrData.HeaderList, 0, argStrXZData, argStrXZ, argStrDailyPT)
 
-      ' lägger ut rubrik
+      ' 罫線の描画
       DrawLine(objSheet, objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE + intRecCnt, CELL_X_AMT))
       objSheet.Range(objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE), objSheet.Cells(CELL_Y_TITLE, CELL_X_AMT)).Borders(Xl.xlBottom).LineStyle = Xl.xlDouble
 
@@ -57,7 +57,7 @@ Public Class ViewPluClass
       objSheet.Range(objSheet.Cells(CELL_Y_TITLE + intRecCnt + CELL_Y_TOTALLINE, CELL_X_TOTAL), objSheet.Cells(CELL_Y_TITLE + intRecCnt + CELL_Y_TOTALLINE, CELL_X_AMT)).Borders(Xl.xlTop).LineStyle = Xl.xlDouble
 
       ItemList = (New ListItemClass).GetListItem(14)
-      ' sätter rubriker
+      ' タイトルのセット
       For L = 0 To ItemList.Length - 1
          objCell = objSheet.Cells(CELL_Y_TITLE, CELL_X_TITLE + L)
          objCell.Value = ItemList(L)
@@ -65,7 +65,7 @@ Public Class ViewPluClass
          objCell = Nothing
       Next L
 
-      ' sätter totaltext
+      ' 合計タイトルのセット
       objCell = objSheet.Cells(CELL_Y_TITLE + intRecCnt + CELL_Y_TOTALLINE, CELL_X_TOTAL)
       objCell.HorizontalAlignment = Xl.xlCenter
       objCell.Value = CUtilIniClass.LISTITEM_XZ.KeyTbl.StrTotal
@@ -73,24 +73,24 @@ Public Class ViewPluClass
 
       objRange = objSheet.Range(objSheet.Cells(CELL_Y_VALUE, CELL_X_TITLE), objSheet.Cells(CELL_Y_VALUE + intRecCnt - 1, CELL_X_TITLE))
       objCell = objRange
-      ' byter format på kolumn till tal (blir rätt justering  mm.).
+      ' 列の表示形式を設定
       objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(0, 0)
       objCell.HorizontalAlignment = Xl.xlCenter
       objCell = Nothing
 
       objRange = objSheet.Range(objSheet.Cells(CELL_Y_VALUE, CELL_X_QTY), objSheet.Cells(CELL_Y_VALUE + intRecCnt - 1, CELL_X_QTY))
       objCell = objRange
-      ' byter format på kolumn till tal (blir rätt justering  mm.).
+      ' 列の表示形式を設定
       objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, CInt(objReadEcrData.HeaderList.Items(1).SubItems(7).Text))
       objCell = Nothing
 
       objRange = objSheet.Range(objSheet.Cells(CELL_Y_VALUE, CELL_X_AMT), objSheet.Cells(CELL_Y_VALUE + intRecCnt - 1, CELL_X_AMT))
       objCell = objRange
-      ' byter format på kolumn till tal (blir rätt justering  mm.).
+      ' 列の表示形式を設定
       objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(3, CInt(objReadEcrData.HeaderList.Items(1).SubItems(8).Text))
       objCell = Nothing
 
-      ' Fyller data
+      ' データの表示
       For L = 0 To intRecCnt - 1
          objSheet.Cells(CELL_Y_VALUE + L, CELL_X_REC) = objReadEcrData.DataSecList.Items(L).SubItems(0).Text
          objSheet.Cells(CELL_Y_VALUE + L, CELL_X_CHAR) = objReadEcrData.DataSecList.Items(L).SubItems(1).Text

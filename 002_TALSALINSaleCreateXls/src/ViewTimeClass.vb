@@ -106,13 +106,13 @@ Public Class ViewTimeClass
 		objCell = objSheet.Range(objSheet.Cells(CELL_Y_VALUE, CELL_X_QTY), objSheet.Cells(CELL_Y_VALUE + intSecMax - 1, CELL_X_QTY))
 
 		' 書式設定
-		objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, CInt(objReadEcrData.HeaderList.Items(1).SubItems(7).Text)) ' 標準
+		objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, CInt(objReadEcrData.HeaderList.Items(1).SubItems(7).Text))
 
 		' 金額列
 		objCell = objSheet.Range(objSheet.Cells(CELL_Y_VALUE, CELL_X_AMT), objSheet.Cells(CELL_Y_VALUE + intSecMax - 1, CELL_X_AMT))
 
 		' 書式設定
-		objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(3, CInt(objReadEcrData.HeaderList.Items(1).SubItems(8).Text)) ' 標準
+		objCell.NumberFormat = CellViewFormatClass.MakeNumberFormat(3, CInt(objReadEcrData.HeaderList.Items(1).SubItems(8).Text))
 
 		' データ行を作る
 		With objSheet
@@ -131,7 +131,7 @@ Public Class ViewTimeClass
 		With objSheet.Cells(CELL_Y_TITLE + intSecMax + CELL_Y_TOTALLINE, CELL_X_QTY)
 
 			' 書式設定
-			.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, CInt(objReadEcrData.HeaderList.Items(1).SubItems(7).Text)) ' 標準
+			.NumberFormat = CellViewFormatClass.MakeNumberFormat(2, CInt(objReadEcrData.HeaderList.Items(1).SubItems(7).Text))
 
 			' 計算式の入力
 			.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(CELL_Y_VALUE, CELL_X_QTY).Address, objSheet.Cells(CELL_Y_TITLE + intSecMax, CELL_X_QTY).Address)
@@ -142,7 +142,7 @@ Public Class ViewTimeClass
 		With objSheet.Cells(CELL_Y_TITLE + intSecMax + CELL_Y_TOTALLINE, CELL_X_AMT)
 
 			' 書式設定
-			.NumberFormat = CellViewFormatClass.MakeNumberFormat(3, CInt(objReadEcrData.HeaderList.Items(1).SubItems(8).Text)) ' 標準
+			.NumberFormat = CellViewFormatClass.MakeNumberFormat(3, CInt(objReadEcrData.HeaderList.Items(1).SubItems(8).Text))
 
 			' 計算式の入力
 			.Value = String.Format("=SUM({0}:{1})", objSheet.Cells(CELL_Y_VALUE, CELL_X_AMT).Address, objSheet.Cells(CELL_Y_TITLE + intSecMax, CELL_X_AMT).Address)

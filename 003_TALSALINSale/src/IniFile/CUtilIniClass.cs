@@ -56,7 +56,7 @@ namespace TALSALIN.Sale.IniFile
 		}
 
         /// <summary>
-		/// 定期付票集計ダイアログ 定期付帳票表示
+		/// 固定合計の非表示設定
 		/// </summary>
 		public class FIXTTL_DISP
         {
@@ -93,7 +93,7 @@ namespace TALSALIN.Sale.IniFile
 			public const string KEY_PT2_CL = "PT2_CL";
 		}
 		/// <summary>
-		/// 定期付票追加設定出品
+		/// 固定合計の合計項目設定
 		/// </summary>
 		public class FIXTTL_ADDITEM
         {

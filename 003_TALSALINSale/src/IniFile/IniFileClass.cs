@@ -13,7 +13,7 @@ namespace TALSALIN.Sale.IniFile
         public const int READSIZE = 1024;
 
         /// <summary>
-        /// 用文字列的形式，读取Ini文件的值（文字列）
+        /// Iniファイルの値を文字列で読み込む
         /// </summary>
         [DllImport("KERNEL32.DLL")]
         public static extern UInt32 GetPrivateProfileString(String argStrAppName, string argStrKeyName, String argStrDefault, StringBuilder argStrReturnedString, UInt32 argSize, string argStrFileName);

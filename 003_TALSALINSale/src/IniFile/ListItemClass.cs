@@ -12,7 +12,7 @@ namespace TALSALIN.Sale.IniFile
 
 			switch( argReportId )
 			{
-				// 11 料理出数
+				// 11 固定合計
 				case 11:
 					result = CUtilIniClass.LISTITEM_XZ.KeyTbl.StrFixTotal;
 					break;

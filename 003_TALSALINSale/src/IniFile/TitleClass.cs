@@ -10,7 +10,7 @@ namespace TALSALIN.Sale.IniFile
 			string result = null;
 			switch( argReportId )
 			{
-				// 11 料理出数
+				// 11 固定合計
 				case 11:
 					result = CUtilIniClass.TITLE_XZ.KeyTbl.StrFixTotal;
 					break;
