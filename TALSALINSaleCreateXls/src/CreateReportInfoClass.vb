@@ -70,7 +70,7 @@ Public Class CreateReportInfoClass
             formatStr = "{1}{0}{2}{0}{3}"
             ' Date, type and count are joined with the separator at index 0. For X the count part
             ' is whatever M4 already holds, which is empty on a new sheet.
-            viewArg = New Object() {Chr(2573), _
+            viewArg = New Object() {vbLf, _
                                     .Range(VIEWPOS_DATE).Value, _
                                     .Range(VIEWPOS_TYPE).Value, _
                                     .Range(VIEWPOS_SEISANCNT).Value}
